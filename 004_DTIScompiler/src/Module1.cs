@@ -79,8 +79,8 @@ namespace DTIScompiler
                     // set loop frequency
                     Console.WriteLine("Please specify the loopfrequency for this sequence.");
                     Console.WriteLine();
-                    Console.WriteLine("0 = Play Forever");
-                    Console.WriteLine("1 = Play Once");
+                    Console.WriteLine("0 = Play Once");
+                    Console.WriteLine("1 = Play Forever");
 
                     // Only 0 and 1 are listed, but any integer is cast without a range check.
                     oSeq.LoopFrequency = (Sequence.ilooptype2)Conversions.ToInteger(Console.ReadLine());

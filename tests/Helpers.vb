@@ -1,0 +1,78 @@
+Imports System.IO
+
+Module Helpers
+    ''' <summary>Runs the message loop until the condition holds or the time runs out.</summary>
+    Function Pump(ByVal until As Func(Of Boolean), Optional ByVal ms As Integer = 3000) As Boolean
+        Dim sw = Stopwatch.StartNew()
+        Do Until until()
+            If sw.ElapsedMilliseconds > ms Then Return False
+            Application.DoEvents()
+            Threading.Thread.Sleep(2)
+        Loop
+        Return True
+    End Function
+
+    Function TempPath(ByVal name As String) As String
+        Dim d = Path.Combine(Path.GetTempPath(), "pelroro-tests", Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(d)
+        Return Path.Combine(d, name)
+    End Function
+
+    Function Solid(ByVal w As Integer, ByVal h As Integer, ByVal c As Color) As Bitmap
+        Dim b As New Bitmap(w, h, Imaging.PixelFormat.Format32bppArgb)
+        Using g = Graphics.FromImage(b)
+            g.Clear(c)
+        End Using
+        Return b
+    End Function
+
+    Function Frames(ByVal n As Integer) As ArrayList
+        Dim l As New ArrayList
+        For i = 0 To n - 1
+            l.Add(Solid(4, 2, Color.FromArgb(255, i * 60, 0, 0)))
+        Next
+        Return l
+    End Function
+End Module
+
+Module Dialogs
+    ''' <summary>
+    ''' Answers the next modal box that opens on this thread: a timer ticks inside its message loop,
+    ''' hands the box to answer, and stops once answer returns True.
+    ''' </summary>
+    Function AnswerModal(ByVal answer As Func(Of Form, Boolean)) As Timer
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                   If f.Modal AndAlso f.Visible AndAlso answer(f) Then t.Stop() : Return
+                               Next
+                           End Sub
+        t.Start()
+        Return t
+    End Function
+
+    Function Dismiss(ByVal box As Form) As Boolean
+        box.Close()
+        Return True
+    End Function
+
+    Function Member(ByVal obj As Object, ByVal name As String) As Object
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance
+        Dim t = obj.GetType()
+        Do
+            Dim p = t.GetProperty(name, flags)
+            If p IsNot Nothing Then Return p.GetValue(obj)
+            Dim f = t.GetField(name, flags)
+            If f IsNot Nothing Then Return f.GetValue(obj)
+            t = t.BaseType
+        Loop
+    End Function
+
+    Sub Raise(ByVal obj As Object, ByVal onEvent As String, ByVal e As EventArgs)
+        Dim t = obj.GetType()
+        Do Until t.GetMethod(onEvent, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {e.GetType()}, Nothing) IsNot Nothing
+            t = t.BaseType
+        Loop
+        t.GetMethod(onEvent, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(obj, {e})
+    End Sub
+End Module
