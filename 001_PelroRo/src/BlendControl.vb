@@ -30,6 +30,18 @@ Public Class BlendControl
     Private usecachedlocation As Boolean
     Private WithEvents hitevents As System.Windows.Forms.UserControl
     Private imousetransparent As Boolean
+
+    Public Sub New()
+        Me.ac = New BlendControlBase
+        Me.hitevents = Me.ac.HitTest
+        Me.api = New Win32
+        Me.tim = New Timer
+        Me.AniTimer = New Timer
+        Me.opac = 1
+        Me.Type = ObjectType.BlendControl
+        AddHandler Me.hitevents.MouseDown, AddressOf BlendControl_MouseDown
+        AddHandler Me.hitevents.MouseUp, AddressOf BlendControl_MouseUp
+    End Sub
     ''' <summary>
     ''' This changes only the hit-test area, not the drawn image.
     ''' </summary>

@@ -139,7 +139,8 @@ Class BlendControlBase
     Private Sub SetRegion(ByVal Bmp As Bitmap)
         Dim Path As New System.Drawing.Drawing2D.GraphicsPath
         Dim gr As Graphics = Me.CreateGraphics
-        Dim r, g As Long
+        Dim r As Long = -1
+        Dim g As Long
         Dim Arr() As Integer
         Dim lockReg As New Rectangle(0, 0, Bmp.Width, Bmp.Height)
         Dim bmpDATA As BitmapData = Bmp.LockBits(lockReg, Imaging.ImageLockMode.ReadWrite, Bmp.PixelFormat)
@@ -156,9 +157,9 @@ Class BlendControlBase
         Dim ColorO As Integer
         Dim xx As Rectangle
         Dim i As Integer
-        For i = 0 To size
+        For i = 0 To size - 1
             r += 1
-            If r > W Then
+            If r >= W Then
                 r = 0
                 g += 1
             End If

@@ -170,6 +170,22 @@ Public Class BlendForm
     Dim firstshow As Boolean
     Dim startopac As Double
 #End Region
+    ''' <summary>
+    ''' Makes the window for Glyph. The first Show paints it at full opacity unless StartingOpacity
+    ''' was set before.
+    ''' </summary>
+    Public Sub New(ByVal Glyph As Bitmap)
+        bf = New BlendFormBase
+        bf.Size = Glyph.Size
+        chil = New BlendControlCollection
+        InternalTimer = New Timer
+        bit = Glyph
+        firstshow = True
+        startopac = 255
+        opac = 1
+        AddHandler bf.MouseDown, AddressOf BlendForm_MouseDown
+        AddHandler bf.MouseUp, AddressOf BlendForm_MouseUp
+    End Sub
 #Region "Properties"
     Public Property Cursor() As Cursor
         Get

@@ -7,6 +7,12 @@ Public Class BlendGroup
 
     Private icontrols As BlendControlCollection
     Private iloc As Point
+
+    Public Sub New()
+        icontrols = New BlendControlCollection
+        Type = ObjectType.BlendGroup
+    End Sub
+
     Public ReadOnly Property Controls() As BlendControlCollection
         Get
             Return icontrols
@@ -75,13 +81,14 @@ Public Class BlendGroup
             Return iloc
         End Get
         Set(ByVal value As Point)
-            ' Each member gets the new group location added to its own current location, not the
-            ' change in location. Setting (10,10) twice moves members by (20,20).
+            ' Each member moves by the change in the group's location, so setting (10,10) twice moves
+            ' members once.
+            Dim moved As New Size(value.X - iloc.X, value.Y - iloc.Y)
             iloc = value
             For Each ob As BlendObject In Me.Controls
-                If ob.Type = ObjectType.BlendControl Then ob.BlendControl().Location = iloc + ob.BlendControl().Location
-                If ob.Type = ObjectType.WindowsControlHost Then ob.WindowsControlHost().Location = iloc + ob.WindowsControlHost().Location
-                If ob.Type = ObjectType.BlendGroup Then ob.BlendGroup().Location = iloc + ob.BlendGroup().Location
+                If ob.Type = ObjectType.BlendControl Then ob.BlendControl().Location = ob.BlendControl().Location + moved
+                If ob.Type = ObjectType.WindowsControlHost Then ob.WindowsControlHost().Location = ob.WindowsControlHost().Location + moved
+                If ob.Type = ObjectType.BlendGroup Then ob.BlendGroup().Location = ob.BlendGroup().Location + moved
             Next
         End Set
     End Property

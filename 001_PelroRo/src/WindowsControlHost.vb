@@ -22,6 +22,19 @@ Public Class WindowsControlHost
     Private iscreated As Boolean
     Private firstshow As Boolean
 
+    Public Sub New()
+        wc = New System.Windows.Forms.Form
+        wc.FormBorderStyle = FormBorderStyle.None
+        wc.ShowInTaskbar = False
+        api = New Win32
+        tim = New System.Windows.Forms.Timer
+        Type = ObjectType.WindowsControlHost
+        firstshow = True
+        startopac = 1
+        AddHandler wc.MouseDown, AddressOf BlendControl_MouseDown
+        AddHandler wc.MouseUp, AddressOf BlendControl_MouseUp
+    End Sub
+
 
     Public Overrides ReadOnly Property SubType() As String
         Get

@@ -12,6 +12,26 @@ Public Class BlendButton
     Private imouseover As ButtonState
     Private imousedown As ButtonState
     Private idisabled As ButtonState
+
+    Public Sub New()
+        inormal = NewState()
+        imouseover = NewState()
+        imousedown = NewState()
+        idisabled = NewState()
+        en = True
+    End Sub
+
+    ''' <summary>
+    ''' A state with an empty glyph slot 0 for the caller to fill, and black text.
+    ''' </summary>
+    Private Shared Function NewState() As ButtonState
+        Dim s As New ButtonState
+        s.Glyphs = New GlyphList
+        s.Glyphs.Add(Nothing)
+        s.Font = New Font(FontFamily.GenericSansSerif, 8.25)
+        s.Color = Color.Black
+        Return s
+    End Function
     Public Sub DoMouseLeave()
         OnMouseLeave(Me, Nothing)
     End Sub
