@@ -228,7 +228,6 @@ Public Class BlendControl
 
                     End Try
                     Me.Paint(bit, False)
-                    g.Clear(Color.Transparent)
                     g.Dispose()
                 Catch ex As Exception
                     ' The exception message carries the position and the glyph count.
@@ -252,7 +251,6 @@ Public Class BlendControl
 
                     End Try
                     Paint(bit, False)
-                    g.Clear(Color.Transparent)
                     g.Dispose()
                     Me.Paint(bit, False)
                 End If
