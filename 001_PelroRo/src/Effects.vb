@@ -5,7 +5,7 @@ Public Module Effects
             Dim p As Double = base.GlobalOpacity
             While base.GlobalOpacity < FinishOpacity
                 Try
-                    base.GlobalOpacity = p
+                    base.GlobalOpacity = Math.Min(p, FinishOpacity)
                 Catch ex As Exception
                 End Try
                 p += Increment
@@ -15,7 +15,7 @@ Public Module Effects
             Dim p As Double = base.GlobalOpacity
             While base.GlobalOpacity > FinishOpacity
                 Try
-                    base.GlobalOpacity = p
+                    base.GlobalOpacity = Math.Max(p, FinishOpacity)
                 Catch ex As Exception
                 End Try
                 p -= Increment

@@ -157,8 +157,44 @@ Public Module Functions
         PlayOnce
         PlayForever
     End Enum
-    Private imskin As New InterfaceSkin
+    Private imskin As InterfaceSkin = DefaultSkin()
     Private iputskin As New InterfaceSkin
+    ''' <summary>
+    ''' The library's own skin, made from its MessageBox resources, used until a caller sets
+    ''' MessageBoxSkin. The places fit the 320 x 160 window frame.
+    ''' </summary>
+    Private Function DefaultSkin() As InterfaceSkin
+        Dim s As New InterfaceSkin
+        s.WindowGlyph = My.Resources.MessageBoxWindowFrame
+        s.CloseButtonNormal = My.Resources.MessageBoxCloseButtonNormal
+        s.CloseButtonMouseOver = My.Resources.MessageBoxCloseButtonMouseOver
+        s.CloseButtonMouseDown = My.Resources.MessageBoxCloseButtonMouseDown
+        s.MinimizeButtonNormal = My.Resources.MessageBoxMinimizeButtonNormal
+        s.MinimizeButtonMouseOver = My.Resources.MessageBoxMinimizeButtonMouseOver
+        s.MinimizeButtonMouseDown = My.Resources.MessageBoxMinimizeButtonMouseDown
+        s.ButtonNormal = My.Resources.MessageBoxButtonNormal
+        s.ButtonMouseOver = My.Resources.MessageBoxButtonMouseOver
+        s.ButtonMouseDown = My.Resources.MessageBoxButtonMouseDown
+        s.TextBayTile = My.Resources.MessageBoxTextBayTile
+        s.TextBayOuterTile = My.Resources.MessageBoxTextBayOuterTile
+        s.TextBayRightCorner = My.Resources.MessageBoxTextBayCorner
+        s.CloseButtonLocation = New Point(296, 10)
+        s.MinimizeButtonLocation = New Point(276, 10)
+        s.DefaultButtonLocation = New Point(235, 127)
+        s.ButtonSpacing = 6
+        s.TextBayLocation = New Point(8, 8)
+        s.TextBayHeight = 20
+        s.TitleTextLocation = New Point(12, 10)
+        s.TitleTextColor = Color.White
+        s.TitleTextFont = New Font(FontFamily.GenericSansSerif, 9, FontStyle.Bold)
+        s.TitleTextRightMargin = 8
+        s.TextBayOuterTileRightMargin = 36
+        s.PromptTextLocation = New Point(12, 40)
+        s.PromptTextColor = Color.White
+        s.PromptTextFont = New Font(FontFamily.GenericSansSerif, 9)
+        s.PromptTextWidth = 296
+        Return s
+    End Function
     Public Property MessageBoxSkin() As InterfaceSkin
         Get
             Return imskin
