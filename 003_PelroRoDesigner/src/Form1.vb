@@ -212,7 +212,7 @@ Public Class Form1
         ' Index 0 is "Object Position", so the arrow buttons move the element until the user
         ' switches to "Object Size".
         ComboBox2.SelectedIndex = 0
-        MsgBox("Welcome to the PelroRo Designer. Please see the PelroRo Documentation (included with your distribution of PelroRo) to learn how to use this tool.", Functions.MessageBoxStyle.Information, "Welcome")
+        MsgBox("Welcome to the PelroRo Designer. Please see the PelroRo Documentation (included with your distribution of PelroRo) to learn how to use this tool.", Functions.MessageBoxStyle.Ok, "Welcome")
     End Sub
 
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
