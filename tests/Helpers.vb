@@ -37,15 +37,16 @@ End Module
 
 Module Dialogs
     ''' <summary>
-    ''' Answers the next modal box that opens on this thread: a timer ticks inside its message loop,
-    ''' hands the box to answer, and stops once answer returns True.
+    ''' Answers the next modal box that opens on this thread: a timer ticks inside its message loop
+    ''' and, once the box has been open for a tick, hands it to answer, until answer returns True.
     ''' </summary>
     Function AnswerModal(ByVal answer As Func(Of Form, Boolean)) As Timer
         Dim t As New Timer With {.Interval = 50}
+        Dim box As Form = Nothing
         AddHandler t.Tick, Sub()
-                               For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                   If f.Modal AndAlso f.Visible AndAlso answer(f) Then t.Stop() : Return
-                               Next
+                               Dim open = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Modal AndAlso f.Visible)
+                               If open IsNot Nothing AndAlso open Is box AndAlso answer(box) Then t.Stop()
+                               box = open
                            End Sub
         t.Start()
         Return t

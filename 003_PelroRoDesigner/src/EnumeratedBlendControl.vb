@@ -44,7 +44,9 @@ Public Class EnumeratedControlHost
     Private Sub EnumeratedBlendControl_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
         Form1.SelectRECT(Me)
         oldloc = Me.Location
-        oldcur = Cursor.Position
+        ' Cursor on its own is the host's Cursor property, typed Object; the screen cursor is
+        ' named in full so the sums below are bound at compile time.
+        oldcur = Windows.Forms.Cursor.Position
         Form1.LoseFocus()
         ' The timer starts last, so its first tick already has both start positions.
         tim.Start()
@@ -55,7 +57,7 @@ Public Class EnumeratedControlHost
             ' The new location is the start location plus how far the cursor has moved. For
             ' example, starting at (10,10) with the cursor going from (100,100) to (105,98) gives
             ' (15,8).
-            Me.Location = oldloc - oldcur + Cursor.Position
+            Me.Location = oldloc - oldcur + Windows.Forms.Cursor.Position
         End If
         Form1.SelectRECT(Me)
     End Sub

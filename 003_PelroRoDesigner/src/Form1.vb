@@ -229,6 +229,9 @@ Public Class Form1
         End Try
     End Sub
     Private Sub ComboBox1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox1.SelectedIndexChanged
+        ' Mono clears the selection, raising this event, before it removes the selected item, so
+        ' Delete Object would stop there with nothing to select.
+        If ComboBox1.SelectedItem Is Nothing Then Return
         ChangeSelectedObject(ComboBox1.SelectedItem)
     End Sub
 
