@@ -196,7 +196,8 @@ Public Class DesignerToolTests
         For i = 0 To 1
             Raise(hits(i), "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
             Cursor.Position = New Point(415 + i, 407)
-            Assert.True(Pump(Function() elements(i).Location = New Point(25 + i, 17)))
+            Dim element = elements(i), target = New Point(25 + i, 17)
+            Assert.True(Pump(Function() element.Location = target))
             Raise(hits(i), "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
             Assert.Same(elements(i), f.selectedobject)
             Cursor.Position = New Point(400, 400)

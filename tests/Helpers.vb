@@ -26,6 +26,14 @@ Module Helpers
         Return b
     End Function
 
+    ''' <summary>A BlendControl on form, painted with glyph (a small red square by default).</summary>
+    Function Placed(ByVal form As PelroRo.BlendForm, Optional ByVal glyph As Bitmap = Nothing) As PelroRo.BlendControl
+        Dim bc As New PelroRo.BlendControl
+        bc.Parent = form
+        bc.Paint(If(glyph, Solid(5, 5, Color.Red)), True)
+        Return bc
+    End Function
+
     Function Frames(ByVal n As Integer) As ArrayList
         Dim l As New ArrayList
         For i = 0 To n - 1

@@ -73,9 +73,7 @@ Public Class MessageBoxTests
     <Fact>
     Sub FadeEndsTheFormAndItsChildrenAtTheTarget()
         Dim form As New BlendForm(Solid(20, 20, Color.Blue))
-        Dim bc As New BlendControl
-        bc.Parent = form
-        bc.Paint(Solid(5, 5, Color.Red), True)
+        Dim bc = Placed(form)
         Effects.Fade(form, 0.07, 0.1, 0.9)
         Assert.Equal(0.9, form.Opacity, 6)
         Assert.Equal(0.9, bc.Opacity, 6)

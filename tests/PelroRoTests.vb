@@ -50,9 +50,7 @@ Public Class BlendFormTests
         AddHandler form.ChildAdded, Sub() added += 1
         AddHandler form.ChildRemoved, Sub() removed += 1
         AddHandler form.Click, Sub() clicks += 1
-        Dim bc As New BlendControl
-        bc.Parent = form
-        bc.Paint(Solid(5, 5, Color.Red), True)
+        Dim bc = Placed(form)
         Dim host As New WindowsControlHost
         host.Parent = form
         Assert.Equal(2, added)
@@ -96,9 +94,7 @@ Public Class BlendFormTests
     <Fact>
     Sub DraggableFormAndDragHandleFollowTheCursor()
         Dim form As New BlendForm(Solid(40, 30, Color.Blue))
-        Dim bc As New BlendControl
-        bc.Parent = form
-        bc.Paint(Solid(5, 5, Color.Red), True)
+        Dim bc = Placed(form)
         form.Location = New Point(100, 100)
         form.Show()
         Cursor.Position = New Point(300, 300)
@@ -125,19 +121,12 @@ Public Class BlendFormTests
 End Class
 
 Public Class BlendControlTests
-    Private Function Placed(ByVal form As BlendForm, ByVal glyph As Bitmap) As BlendControl
-        Dim bc As New BlendControl
-        bc.Parent = form
-        bc.Paint(glyph, True)
-        Return bc
-    End Function
-
     <Fact>
     Sub ShowsHidesMovesSizesAndForwardsItsEvents()
         Dim form As New BlendForm(Solid(60, 60, Color.Blue))
         form.Location = New Point(100, 100)
         form.Show()
-        Dim bc = Placed(form, Solid(5, 5, Color.Red))
+        Dim bc = Placed(form)
         Dim hit = Control.FromHandle(CType(bc.BaseHWnd, IntPtr))
         Dim shown = 0, downs = 0, keyups = 0
         AddHandler bc.OnShow, Sub() shown += 1
@@ -184,7 +173,7 @@ Public Class BlendControlTests
     Sub ParentIsSetOnceAndANegativeLocationIsOnlyRemembered()
         Dim form As New BlendForm(Solid(60, 60, Color.Blue))
         form.Location = New Point(100, 100)
-        Dim bc = Placed(form, Solid(5, 5, Color.Red))
+        Dim bc = Placed(form)
         Assert.Throws(Of ApplicationException)(Sub() bc.Parent = New BlendForm(Solid(5, 5, Color.Blue)))
         Assert.Same(form, bc.Parent)
         Assert.Equal(1, form.Children.Count)
@@ -197,7 +186,7 @@ Public Class BlendControlTests
     <Fact>
     Sub ZOrderCallsRaiseTheirEvents()
         Dim form As New BlendForm(Solid(60, 60, Color.Blue))
-        Dim bc = Placed(form, Solid(5, 5, Color.Red))
+        Dim bc = Placed(form)
         Dim seen As New List(Of String)
         AddHandler bc.BroughtToFront, Sub() seen.Add("front")
         AddHandler bc.SentToBack, Sub() seen.Add("back")
@@ -214,8 +203,8 @@ Public Class BlendControlTests
     Sub FocusingOneChildUnfocusesItsSiblings()
         Dim form As New BlendForm(Solid(60, 60, Color.Blue))
         form.Show()
-        Dim a = Placed(form, Solid(5, 5, Color.Red))
-        Dim b = Placed(form, Solid(5, 5, Color.Red))
+        Dim a = Placed(form)
+        Dim b = Placed(form)
         a.Show()
         b.Show()
         b.Focused = True
@@ -416,15 +405,11 @@ Public Class ControlsTests
     Sub GroupPassesCallsOnAndMovesMembersByTheChange()
         Dim form As New BlendForm(Solid(60, 60, Color.Blue))
         form.Show()
-        Dim bc As New BlendControl
-        bc.Parent = form
-        bc.Paint(Solid(5, 5, Color.Red), True)
+        Dim bc = Placed(form)
         Dim host As New WindowsControlHost
         host.Parent = form
         Dim inner As New BlendGroup
-        Dim bc2 As New BlendControl
-        bc2.Parent = form
-        bc2.Paint(Solid(5, 5, Color.Red), True)
+        Dim bc2 = Placed(form)
         inner.Controls.Add(bc2)
         Dim group As New BlendGroup
         group.Controls.Add(bc)
