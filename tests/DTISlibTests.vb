@@ -22,10 +22,7 @@ Public Class DTISlibTests
 
     <Fact>
     Sub LoadsFromAnOpenFileHandle()
-        Dim s As New Sequence(Frames(2))
-        s.FramesPerSecond = 10
-        Dim p = TempPath("h.dtis")
-        s.SaveToFile(p, FileMode.CreateNew)
+        Dim p = SavedSequence(2, 10)
         Using fs As New FileStream(p, FileMode.Open, FileAccess.Read)
             Dim l As New Sequence(fs.SafeFileHandle)
             Assert.Equal(2, l.Frames.Count)

@@ -34,6 +34,15 @@ Module Helpers
         Return bc
     End Function
 
+    ''' <summary>Saves a sequence of n frames at fps frames per second and gives its path.</summary>
+    Function SavedSequence(ByVal n As Integer, ByVal fps As Long) As String
+        Dim s As New DTISlib.Sequence(Frames(n))
+        s.FramesPerSecond = fps
+        Dim p = TempPath("s.dtis")
+        s.SaveToFile(p, FileMode.CreateNew)
+        Return p
+    End Function
+
     Function Frames(ByVal n As Integer) As ArrayList
         Dim l As New ArrayList
         For i = 0 To n - 1
@@ -79,9 +88,11 @@ Module Dialogs
 
     Sub Raise(ByVal obj As Object, ByVal onEvent As String, ByVal e As EventArgs)
         Dim t = obj.GetType()
-        Do Until t.GetMethod(onEvent, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {e.GetType()}, Nothing) IsNot Nothing
+        Dim m As Reflection.MethodInfo
+        Do
+            m = t.GetMethod(onEvent, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {e.GetType()}, Nothing)
             t = t.BaseType
-        Loop
-        t.GetMethod(onEvent, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(obj, {e})
+        Loop While m Is Nothing
+        m.Invoke(obj, {e})
     End Sub
 End Module

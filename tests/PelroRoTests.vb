@@ -452,11 +452,7 @@ Public Class ControlsTests
         Assert.Equal(Color.Red.ToArgb, t.GetPixel(7, 0).ToArgb)
         Assert.Equal(Color.Red.ToArgb, t.GetPixel(4, 1).ToArgb)
 
-        Dim s As New DTISlib.Sequence(Frames(3))
-        s.FramesPerSecond = 10
-        Dim p = TempPath("g.dtis")
-        s.SaveToFile(p, IO.FileMode.CreateNew)
-        Dim glyphs = LoadGlyphsFromDTISfile(p)
+        Dim glyphs = LoadGlyphsFromDTISfile(SavedSequence(3, 10))
         Assert.Equal(3, glyphs.Count)
         Assert.Equal(120, glyphs(2).GetPixel(0, 0).R)
     End Sub

@@ -20,10 +20,7 @@ Public Class ViewerTests
 
     <Fact>
     Sub OpensAFileAndPlaysIt()
-        Dim s As New Sequence(Frames(3))
-        s.FramesPerSecond = 50
-        Dim p = TempPath("v.dtis")
-        s.SaveToFile(p, FileMode.CreateNew)
+        Dim p = SavedSequence(3, 50)
 
         AnswerModal(AddressOf Dismiss)
         Dim f As New DTIS_Viewer.Form1
