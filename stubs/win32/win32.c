@@ -3,7 +3,8 @@
  * Mono where no Windows DLLs exist. PelroRo.dll.config maps both DLL names to this library.
  * Device contexts are small records; window long values are kept per window and index. There is no
  * layered-window compositor here, so UpdateLayeredWindow and the show and z-order calls accept
- * their arguments and report success without drawing anything.
+ * their arguments and report success without drawing anything. Under Mono, Bitmap.GetHbitmap hands
+ * out a new libgdiplus image, so DeleteObject frees it with GdipDisposeImage.
  */
 #include <stdint.h>
 #include <stdlib.h>
@@ -17,7 +18,8 @@ void *GetDC(intptr_t hwnd) { return calloc(1, sizeof(dc)); }
 int32_t ReleaseDC(intptr_t hwnd, dc *hdc) { free(hdc); return 1; }
 void *CreateCompatibleDC(dc *hdc) { return calloc(1, sizeof(dc)); }
 int32_t DeleteDC(dc *hdc) { free(hdc); return 1; }
-int32_t DeleteObject(void *obj) { return obj != NULL; }
+int32_t GdipDisposeImage(void *image);
+int32_t DeleteObject(void *obj) { return obj != NULL && GdipDisposeImage(obj) == 0; }
 
 void *SelectObject(dc *hdc, void *obj)
 {
