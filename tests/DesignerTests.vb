@@ -16,17 +16,20 @@ Public Class DesignerStartTests
     End Function
 
     <Fact>
-    Sub LicenceCheckRefusesTheKeyAndEndsTheProgram()
+    Sub LicenceCheckRefusesTheKeyOpensTheSupportPageAndEndsTheProgram()
+        ' With no desktop, xdg-open hands a web address to the program named in BROWSER.
+        Dim opened = TempPath("opened.txt"), browser = TempPath("browser.sh")
+        File.WriteAllText(browser, "#!/bin/sh" & vbLf & "echo ""$1"" > '" & opened & "'" & vbLf)
+        Process.Start("chmod", "+x " & browser).WaitForExit()
         Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PelroRoDesigner.exe") & """")
         psi.UseShellExecute = False
-        psi.RedirectStandardOutput = True
+        psi.EnvironmentVariables("BROWSER") = browser
         Using p = Process.Start(psi)
             Dim box = ""
             Assert.True(Pump(Function()
                                  box = Xdo("search --onlyvisible --name ""LICENSE ERROR""")
                                  Return box <> ""
                              End Function, 30000))
-            Dim err = p.StandardOutput.ReadToEndAsync()
             Xdo("mousemove --window " & box.Split(CChar(vbLf))(0) & " 272 138 click 1")
             Dim designerShown = False
             Assert.True(Pump(Function()
@@ -34,7 +37,8 @@ Public Class DesignerStartTests
                                  Return p.HasExited
                              End Function, 30000))
             Assert.False(designerShown)
-            Assert.Contains("GoToLink", err.Result)
+            Assert.True(Pump(Function() File.Exists(opened), 10000))
+            Assert.Equal("http://www.vendor.example/support", File.ReadAllText(opened).Trim())
         End Using
     End Sub
 End Class

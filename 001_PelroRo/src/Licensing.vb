@@ -92,6 +92,8 @@ Public Module Licensing
     End Function
     Friend Sub GoToLink(ByVal url As String)
         Dim start As New ProcessStartInfo(url)
+        ' Mono cannot open a web address itself, so on Linux the desktop's opener is started with it.
+        If Environment.OSVersion.Platform = PlatformID.Unix Then start = New ProcessStartInfo("xdg-open", url)
         Process.Start(start)
     End Sub
 
