@@ -141,6 +141,9 @@ Public Class DesignerToolTests
         Assert.Equal(New Point(30, 25), glyph.Location)
         f.TextBox1.Text = "x"
         Assert.Equal(New Point(30, 25), glyph.Location)
+        f.TextBox4.Text = "60"
+        f.TextBox3.Text = "50"
+        Assert.Equal(New Size(60, 50), glyph.Size)
 
         f.ComboBox1.SelectedItem = rect
         Assert.Equal(New Point(30, 25), glyph.Location)
@@ -150,7 +153,7 @@ Public Class DesignerToolTests
 
         glyph.locked = True
         f.ComboBox1.SelectedItem = glyph
-        Assert.Equal("30,25,10,8", Fields())
+        Assert.Equal("30,25,60,50", Fields())
         Assert.False(f.TextBox1.Enabled Or f.TextBox2.Enabled Or f.TextBox3.Enabled Or f.TextBox4.Enabled)
         f.Close()
     End Sub
@@ -185,6 +188,10 @@ Public Class DesignerToolTests
         Assert.Equal(New Size(size.Width + 1, size.Height - 1), rect.Size)
         Hold(f.Button6, 600)
         Assert.True(rect.Size.Height > size.Height + 1)
+        Dim glyph = MakeGlyph()
+        Hold(f.Button7, 20)
+        Hold(f.Button6, 20)
+        Assert.Equal(New Size(11, 9), glyph.Size)
         f.Close()
     End Sub
 

@@ -7,6 +7,7 @@ Public Class BlendControl
 
     Private opac As Double
     Private bit As Bitmap
+    Private drawnsize As Size
     Private oldloc, oldcur As Point
     Private isdh As Boolean
     Private WithEvents tim As Timer
@@ -186,17 +187,20 @@ Public Class BlendControl
             ' This is stored only after SetBitmap succeeds, so LastBitmap is always the last glyph
             ' actually painted through Paint.
             Me.bit = Glyph
+            Me.drawnsize = Glyph.Size
         Catch ex As Exception
 
         End Try
     End Sub
 
     ''' <summary>
-    ''' Unlike Paint, this does not record the glyph, so LastBitmap keeps the source image.
+    ''' Unlike Paint, this does not record the glyph, so LastBitmap keeps the source image; only
+    ''' the size drawn is recorded, for Size to read.
     ''' </summary>
     Private Sub SpecialPaint(ByVal Glyph As Bitmap, ByVal RegionChanged As Boolean)
         Try
             Me.ac.SetBitmap(Glyph, CByte(Me.opac * 255), RegionChanged)
+            Me.drawnsize = Glyph.Size
         Catch ex As Exception
 
         End Try
@@ -264,7 +268,7 @@ Public Class BlendControl
 
     Public Property Size() As Size
         Get
-            Return Me.bit.Size
+            Return Me.drawnsize
         End Get
         Set(ByVal Value As Size)
             Dim bit As New Bitmap(Value.Width, Value.Height)
