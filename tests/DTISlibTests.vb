@@ -85,4 +85,21 @@ Public Class DTISlibTests
         s.PreviousFrame()
         Assert.Equal(1, s.Position)
     End Sub
+
+    <Theory>
+    <InlineData(Sequence.ilooptype.FowardsBackwards, "1,2,1,0,1")>
+    <InlineData(Sequence.ilooptype.BackwardsFowards, "1,0,1,2,1")>
+    Sub PreviousFrameTurnsAtBothEndsOfAPingPong(ByVal dir As Sequence.ilooptype, ByVal order As String)
+        Dim s As New Sequence(Frames(3))
+        s.LoopDirection = dir
+        Dim seen As New List(Of Integer)
+        AddHandler s.FrameChanged, Sub(p) seen.Add(p)
+        s.Start()
+        s.Pause()
+        For i = 1 To 5
+            s.PreviousFrame()
+        Next
+        Assert.Equal(order, String.Join(",", seen))
+        Assert.Same(s.Frame(1), s.CurrentFrame)
+    End Sub
 End Class

@@ -108,9 +108,10 @@ Public Class Sequence
                 End If
 
             Case ilooptype.FowardsBackwards
-                If pos = iframes.Count - 1 Then dirmod = -1
-                If pos = 0 Then dirmod = 1
-                ' Subtracting dirmod moves against the current ping-pong direction.
+                ' Subtracting dirmod moves against the current ping-pong direction; at either end
+                ' the direction is set so that the step turns back into the frames.
+                If pos = iframes.Count - 1 Then dirmod = 1
+                If pos = 0 Then dirmod = -1
                 pos -= dirmod
 
             Case ilooptype.BackwardsFowards
@@ -119,8 +120,8 @@ Public Class Sequence
                     pos = iframes.Count - 1
                 End If
 
-                If pos = iframes.Count - 1 Then dirmod = -1
-                If pos = 0 Then dirmod = 1
+                If pos = iframes.Count - 1 Then dirmod = 1
+                If pos = 0 Then dirmod = -1
                 pos -= dirmod
         End Select
         firstinterval = False
