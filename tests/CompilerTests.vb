@@ -18,10 +18,10 @@ Public Class CompilerTests
         End Using
     End Function
 
-    Private Function PngFolder() As String
+    Private Function PngFolder(Optional ByVal n As Integer = 3) As String
         Dim d = Path.GetDirectoryName(TempPath("x"))
-        For i = 0 To 2
-            Solid(5, 5, Color.FromArgb(200, 0, i * 100, 0)).Save(Path.Combine(d, "f" & i & ".png"), Imaging.ImageFormat.Png)
+        For i = 0 To n - 1
+            Solid(5, 5, Color.FromArgb(255, 0, i * 20, 0)).Save(Path.Combine(d, "f" & i.ToString("00") & ".png"), Imaging.ImageFormat.Png)
         Next
         Return d
     End Function
@@ -36,6 +36,17 @@ Public Class CompilerTests
         Assert.Equal(Sequence.ilooptype2.PlayOnce, s.LoopFrequency)
         Assert.Equal(25L, s.FramesPerSecond)
         Assert.Equal(3, s.Frames.Count)
+    End Sub
+
+    <Fact>
+    Sub PacksTheFramesInFileNameOrder()
+        Dim folder = PngFolder(10)
+        Dim listed = Directory.GetFiles(folder)
+        Assert.NotEqual(listed.OrderBy(Function(f) f), listed)
+        Dim output = TempPath("n.dtis")
+        Run("|" & output & "|" & folder & "|0|1|10|||")
+        Dim s As New Sequence(output)
+        Assert.Equal(Enumerable.Range(0, 10).Select(Function(i) i * 20), s.Frames.Cast(Of Bitmap).Select(Function(b) CInt(b.GetPixel(0, 0).G)))
     End Sub
 
     <Fact>

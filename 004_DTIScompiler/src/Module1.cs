@@ -2,6 +2,7 @@ using System;
 using System.Collections;
 using System.Collections.ObjectModel;
 using System.Drawing;
+using System.Linq;
 using DTISlib;
 using Microsoft.VisualBasic.CompilerServices;
 
@@ -47,7 +48,8 @@ namespace DTIScompiler
 
                     ArrayList bmps = new ArrayList();
 
-                    foreach (string sFile in sfiles)
+                    // Frames are packed in file-name order, whatever order the folder lists them in.
+                    foreach (string sFile in sfiles.OrderBy(f => f, StringComparer.OrdinalIgnoreCase))
                     {
                         // Strips the directory prefix so only the file name part is echoed; this
                         // assumes GetFiles returns paths that begin with the text exactly as
