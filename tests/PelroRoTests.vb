@@ -46,10 +46,12 @@ Public Class BlendFormTests
     <Fact>
     Sub ShowsMovesFadesHidesAndClosesWithItsChildren()
         Dim form As New BlendForm(Solid(40, 30, Color.Blue))
-        Dim added = 0, removed = 0, clicks = 0
+        Dim added = 0, removed = 0, clicks = 0, downs = 0, ups = 0
         AddHandler form.ChildAdded, Sub() added += 1
         AddHandler form.ChildRemoved, Sub() removed += 1
         AddHandler form.Click, Sub() clicks += 1
+        AddHandler form.MouseDown, Sub() downs += 1
+        AddHandler form.MouseUp, Sub() ups += 1
         Dim bc = Placed(form)
         Dim host As New WindowsControlHost
         host.Parent = form
@@ -66,8 +68,10 @@ Public Class BlendFormTests
         Dim window As Form = Control.FromHandle(form.HWnd)
         Assert.True(window.Visible)
         Assert.Equal(1.0, form.Opacity)
+        Raise(window, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+        Raise(window, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
         Raise(window, "OnClick", EventArgs.Empty)
-        Assert.Equal(1, clicks)
+        Assert.Equal("1 1 1", String.Join(" ", downs, ups, clicks))
 
         form.Width = 80
         Assert.Equal(New Size(80, 30), form.LastBitmap.Size)

@@ -369,9 +369,6 @@ Public Class BlendForm
     End Sub
     Private Sub bf_Move(ByVal sender As Object, ByVal e As System.EventArgs) Handles bf.LocationChanged, bf.Move
     End Sub
-    Private Sub bf_MouseDown(ByVal Sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles bf.MouseDown
-        RaiseEvent MouseDown(Sender, e)
-    End Sub
     Private Sub OnClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles bf.Click
         RaiseEvent Click(sender, e)
     End Sub
@@ -436,9 +433,6 @@ Public Class BlendForm
     Public Event MouseHover(ByVal sender As Object, ByVal e As System.EventArgs)
     Public Event MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs)
     Public Event MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
-    Private Sub bf_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles bf.MouseUp
-        RaiseEvent MouseUp(sender, e)
-    End Sub
     Public Event MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
     Public Event MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
     Public Event KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
