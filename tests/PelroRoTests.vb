@@ -391,6 +391,8 @@ Public Class ControlsTests
         host.AutomaticMouseTransparency = True
         host.SendToBack()
         Assert.True(host.IsMouseTransparent)
+        host.SetMouseTransparent(True)
+        Assert.True(host.IsMouseTransparent)
         host.BringForward()
         Assert.False(host.IsMouseTransparent)
         host.SendBackward()

@@ -98,11 +98,11 @@ Public Class WindowsControlHost
             wsex = Win32.WindowStyles.WS_EX_TRANSPARENT
             SetWindowLong(HWnd, GWL_EXSTYLE, GetWindowLong(HWnd, GWL_EXSTYLE) Or wsex)
             istransparent = True
-        ElseIf istransparent = True Then
+        ElseIf IsInvisibleToMouseEvents = False And istransparent = True Then
             wsex2 = Win32.WindowStyles.WS_EX_TRANSPARENT
 
-            ' Only reached while istransparent is True, which is set only after this class ORs the
-            ' bit in, so subtracting removes exactly WS_EX_TRANSPARENT.
+            ' Only False clears it, and only while istransparent is True, which is set only after
+            ' this class ORs the bit in, so subtracting removes exactly WS_EX_TRANSPARENT.
             SetWindowLong(HWnd, GWL_EXSTYLE, GetWindowLong(HWnd, GWL_EXSTYLE) - wsex2)
 
             istransparent = False
