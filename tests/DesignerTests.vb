@@ -266,6 +266,25 @@ Public Class DesignerToolTests
     End Sub
 
     <Fact>
+    Sub ArrowKeyReleaseMovesTheFocusedElementOnePixelUnlessLocked()
+        Canvas()
+        Dim elements As Object() = {MakeGlyph(), MakeLabel("Hi"), MakeRect()}
+        Dim hits As Control() = {Control.FromHandle(CType(elements(0).BaseHWnd, IntPtr)), Control.FromHandle(CType(elements(1).BaseHWnd, IntPtr)), Control.FromHandle(elements(2).HWnd)}
+        For i = 0 To 2
+            Dim element = elements(i)
+            f.ChangeSelectedObject(element)
+            Assert.True(Pump(Function() element.Focused))
+            Raise(hits(i), "OnKeyUp", New KeyEventArgs(Keys.Right))
+            Raise(hits(i), "OnKeyUp", New KeyEventArgs(Keys.Down))
+            Assert.Equal(New Point(11, 11), element.Location)
+            element.locked = True
+            Raise(hits(i), "OnKeyUp", New KeyEventArgs(Keys.Left))
+            Assert.Equal(New Point(11, 11), element.Location)
+        Next
+        f.Close()
+    End Sub
+
+    <Fact>
     Sub DeleteTakesTheElementOffTheCanvasAndTheList()
         Dim frm = Canvas()
         Dim glyph = MakeGlyph()

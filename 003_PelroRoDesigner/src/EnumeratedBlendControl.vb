@@ -23,7 +23,7 @@ Public Class EnumeratedControlHost
         ' This is the text the selection list shows for the item.
         Return "Rect[" + Me.HWnd.ToString + "]"
     End Function
-    Private Sub EnumeratedBlendControl_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub EnumeratedBlendControl_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
         ' Each arrow key release nudges the item one pixel, with Y growing downward. A locked item
         ' ignores the keys.
         If Me.Focused = True And locked = False Then
@@ -88,7 +88,7 @@ Public Class ELabel
     Public Overrides Function ToString() As String
         Return "Label." + Text
     End Function
-    Private Sub EnumeratedBlendControl_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub EnumeratedBlendControl_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
         If Me.Focused = True And locked = False Then
             If e.KeyCode = Keys.Left Then
                 Me.Location = New Point(Me.Location.X - 1, Me.Location.Y)
@@ -147,7 +147,7 @@ Public Class EnumeratedBlendControl
         ' The list shows "Glyph." followed by the image file name given at construction.
         Return "Glyph." + imgfile
     End Function
-    Private Sub EnumeratedBlendControl_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub EnumeratedBlendControl_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
         If Me.Focused = True And locked = False Then
             If e.KeyCode = Keys.Left Then
                 Me.Location = New Point(Me.Location.X - 1, Me.Location.Y)
