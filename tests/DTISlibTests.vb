@@ -42,11 +42,13 @@ Public Class DTISlibTests
     End Sub
 
     <Theory>
-    <InlineData(Sequence.ilooptype.Fowards, "1,2,0,1")>
-    <InlineData(Sequence.ilooptype.Backwards, "2,1,0,2")>
-    <InlineData(Sequence.ilooptype.FowardsBackwards, "1,2,1,0,1")>
-    <InlineData(Sequence.ilooptype.BackwardsFowards, "1,0,1,2,1")>
-    Sub NextFrameFollowsTheLoopDirection(ByVal dir As Sequence.ilooptype, ByVal order As String)
+    <InlineData(Sequence.ilooptype.Fowards, False, "1,2,0,1")>
+    <InlineData(Sequence.ilooptype.Backwards, False, "2,1,0,2")>
+    <InlineData(Sequence.ilooptype.FowardsBackwards, False, "1,2,1,0,1")>
+    <InlineData(Sequence.ilooptype.BackwardsFowards, False, "1,0,1,2,1")>
+    <InlineData(Sequence.ilooptype.FowardsBackwards, True, "1,2,1,0,1")>
+    <InlineData(Sequence.ilooptype.BackwardsFowards, True, "1,0,1,2,1")>
+    Sub StepsFollowTheLoopDirectionAndTurnAtTheEnds(ByVal dir As Sequence.ilooptype, ByVal back As Boolean, ByVal order As String)
         Dim s As New Sequence(Frames(3))
         s.LoopDirection = dir
         Dim seen As New List(Of Integer)
@@ -54,7 +56,7 @@ Public Class DTISlibTests
         s.Start()
         s.Pause()
         For i = 1 To order.Split(","c).Length
-            s.NextFrame()
+            If back Then s.PreviousFrame() Else s.NextFrame()
         Next
         Assert.Equal(order, String.Join(",", seen))
         Assert.Equal(seen.Last, s.Position)
@@ -86,20 +88,4 @@ Public Class DTISlibTests
         Assert.Equal(1, s.Position)
     End Sub
 
-    <Theory>
-    <InlineData(Sequence.ilooptype.FowardsBackwards, "1,2,1,0,1")>
-    <InlineData(Sequence.ilooptype.BackwardsFowards, "1,0,1,2,1")>
-    Sub PreviousFrameTurnsAtBothEndsOfAPingPong(ByVal dir As Sequence.ilooptype, ByVal order As String)
-        Dim s As New Sequence(Frames(3))
-        s.LoopDirection = dir
-        Dim seen As New List(Of Integer)
-        AddHandler s.FrameChanged, Sub(p) seen.Add(p)
-        s.Start()
-        s.Pause()
-        For i = 1 To 5
-            s.PreviousFrame()
-        Next
-        Assert.Equal(order, String.Join(",", seen))
-        Assert.Same(s.Frame(1), s.CurrentFrame)
-    End Sub
 End Class
