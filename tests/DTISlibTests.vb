@@ -87,5 +87,4 @@ Public Class DTISlibTests
         s.PreviousFrame()
         Assert.Equal(1, s.Position)
     End Sub
-
 End Class
