@@ -78,6 +78,26 @@ Public Class DTISlibTests
         Assert.Equal(n, seen.Count)
     End Sub
 
+    <Theory>
+    <InlineData(Sequence.ilooptype.Fowards, "1,2", "0,1,2")>
+    <InlineData(Sequence.ilooptype.Backwards, "2,1,0", "2,1,0")>
+    <InlineData(Sequence.ilooptype.FowardsBackwards, "1,2,1,0", "1,2,1,0")>
+    <InlineData(Sequence.ilooptype.BackwardsFowards, "1,0,1,2", "1,0,1,2")>
+    Sub PlayOnceStopsWhereTheLoopWouldStartOverAndStartPlaysItAgain(ByVal dir As Sequence.ilooptype, ByVal run As String, ByVal again As String)
+        Dim s As New Sequence(Frames(3))
+        s.LoopDirection = dir
+        s.LoopFrequency = Sequence.ilooptype2.PlayOnce
+        s.FramesPerSecond = 50
+        Dim seen As New List(Of Integer)
+        AddHandler s.FrameChanged, Sub(p) seen.Add(p)
+        For Each expected In {run, run & "," & again}
+            s.Start()
+            Pump(Function() seen.Count >= expected.Split(","c).Length)
+            Pump(Function() False, 150)
+            Assert.Equal(expected, String.Join(",", seen))
+        Next
+    End Sub
+
     <Fact>
     Sub PreviousFrameAtZeroGoingForwardsStaysAtZero()
         Dim s As New Sequence(Frames(3))

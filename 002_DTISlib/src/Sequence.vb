@@ -47,7 +47,7 @@ Public Class Sequence
         If paused = False Then
             firstinterval = True
         End If
-        paused = True
+        paused = False
         timer.Start()
     End Sub
 
@@ -135,8 +135,12 @@ Public Class Sequence
     End Sub
 
     Private Sub timetochange(ByVal sender As Object, ByVal e As EventArgs) Handles timer.Tick
+        ' A sequence set to play once stops on the step that would start its loop over, keeping the
+        ' frame it reached; the first step after Start begins a new run instead.
+        Dim once As Boolean = iloopfreq = ilooptype2.PlayOnce And Not firstinterval
         Select Case LoopDirection
             Case ilooptype.Fowards
+                If once And pos = iframes.Count - 1 Then timer.Stop() : Return
                 If pos = iframes.Count - 1 Then
                     pos = 0
                 Else
@@ -144,6 +148,7 @@ Public Class Sequence
                 End If
 
             Case ilooptype.Backwards
+                If once And pos = 0 Then timer.Stop() : Return
                 If pos = 0 Then
                     pos = iframes.Count - 1
                 Else
@@ -151,6 +156,7 @@ Public Class Sequence
                 End If
 
             Case ilooptype.FowardsBackwards
+                If once And pos = 0 And dirmod = -1 Then timer.Stop() : Return
                 If pos = iframes.Count - 1 Then dirmod = -1
                 If pos = 0 Then dirmod = 1
                 pos += dirmod
@@ -161,6 +167,7 @@ Public Class Sequence
                     pos = iframes.Count - 1
                 End If
 
+                If once And pos = iframes.Count - 1 And dirmod = 1 Then timer.Stop() : Return
                 If pos = iframes.Count - 1 Then dirmod = -1
                 If pos = 0 Then dirmod = 1
                 pos += dirmod
