@@ -11,7 +11,10 @@ Public Class DTISlibTests
         Dim p = TempPath("a.dtis")
         s.SaveToFile(p, FileMode.CreateNew)
 
-        Dim l As New Sequence(p)
+        Dim l As Sequence
+        Using reader As New FileStream(p, FileMode.Open, FileAccess.Read, FileShare.Read)
+            l = New Sequence(p)
+        End Using
         Assert.Equal(Sequence.ilooptype.Backwards, l.LoopDirection)
         Assert.Equal(Sequence.ilooptype2.PlayOnce, l.LoopFrequency)
         Assert.Equal(20L, l.FramesPerSecond)
@@ -31,14 +34,11 @@ Public Class DTISlibTests
     End Sub
 
     <Fact>
-    Sub FileHoldingAnotherTypeIsRefused()
-        Dim p = TempPath("bad.dtis")
-        Using fs As New FileStream(p, FileMode.CreateNew)
-            Dim bad As New ArrayList From {Sequence.ilooptype.Fowards, Sequence.ilooptype2.PlayOnce, 10L, New Hashtable}
-            Dim f As New Runtime.Serialization.Formatters.Binary.BinaryFormatter
-            f.Serialize(fs, bad)
-        End Using
+    Sub FileHoldingAnotherTypeIsRefusedAndLeftClosed()
+        Dim p = ForeignSequence()
         Assert.Throws(Of Runtime.Serialization.SerializationException)(Function() New Sequence(p))
+        Using again As New FileStream(p, FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+        End Using
     End Sub
 
     <Theory>

@@ -43,6 +43,17 @@ Module Helpers
         Return p
     End Function
 
+    ''' <summary>A sequence file whose list holds a type that no sequence file has.</summary>
+    Function ForeignSequence() As String
+        Dim p = TempPath("bad.dtis")
+        Using fs As New FileStream(p, FileMode.CreateNew)
+            Dim bad As New ArrayList From {DTISlib.Sequence.ilooptype.Fowards, DTISlib.Sequence.ilooptype2.PlayOnce, 10L, New Hashtable}
+            Dim f As New Runtime.Serialization.Formatters.Binary.BinaryFormatter
+            f.Serialize(fs, bad)
+        End Using
+        Return p
+    End Function
+
     Function Frames(ByVal n As Integer) As ArrayList
         Dim l As New ArrayList
         For i = 0 To n - 1

@@ -228,59 +228,68 @@ Public Class Sequence
     End Sub
 
     Sub New(ByVal DTISfile As String)
-        ' Opens the file for exclusive read and write, so it fails if the file is read-only or
-        ' already open elsewhere.
-        Dim fs As New IO.FileStream(DTISfile, IO.FileMode.Open, IO.FileAccess.ReadWrite, IO.FileShare.None)
-        Dim f As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
-        f.Binder = New FrameFileBinder()
-        Dim readarray As System.Collections.ArrayList = f.Deserialize(fs)
-        Me.iloopdir = readarray.Item(0)
-        Me.iloopfreq = readarray.Item(1)
-        ' Goes through the property so that the timer interval is set from the stored rate.
-        Me.FramesPerSecond = readarray.Item(2)
-        ' Each call removes the current item 0, so three calls drop the direction, frequency and
-        ' rate headers and leave only the frames.
-        readarray.Remove(readarray.Item(0))
-        readarray.Remove(readarray.Item(0))
-        readarray.Remove(readarray.Item(0))
-        Me.iframes = readarray
-        fs.Close()
+        ' Opens the file for reading only, so a read-only file, or one that others are reading,
+        ' still loads. The file is closed whether or not it reads well.
+        Dim fs As New IO.FileStream(DTISfile, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
+        Try
+            Dim f As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+            f.Binder = New FrameFileBinder()
+            Dim readarray As System.Collections.ArrayList = f.Deserialize(fs)
+            Me.iloopdir = readarray.Item(0)
+            Me.iloopfreq = readarray.Item(1)
+            ' Goes through the property so that the timer interval is set from the stored rate.
+            Me.FramesPerSecond = readarray.Item(2)
+            ' Each call removes the current item 0, so three calls drop the direction, frequency and
+            ' rate headers and leave only the frames.
+            readarray.Remove(readarray.Item(0))
+            readarray.Remove(readarray.Item(0))
+            readarray.Remove(readarray.Item(0))
+            Me.iframes = readarray
+        Finally
+            fs.Close()
+        End Try
     End Sub
 
     Sub New(ByVal DTISresource As Microsoft.Win32.SafeHandles.SafeFileHandle)
         Dim fs As New IO.FileStream(DTISresource, IO.FileAccess.Read)
-        Dim f As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
-        f.Binder = New FrameFileBinder()
-        Dim readarray As System.Collections.ArrayList = f.Deserialize(fs)
-        Me.iloopdir = readarray.Item(0)
-        Me.iloopfreq = readarray.Item(1)
-        Me.FramesPerSecond = readarray.Item(2)
-        readarray.Remove(readarray.Item(0))
-        readarray.Remove(readarray.Item(0))
-        readarray.Remove(readarray.Item(0))
-        Me.iframes = readarray
-        fs.Close()
+        Try
+            Dim f As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+            f.Binder = New FrameFileBinder()
+            Dim readarray As System.Collections.ArrayList = f.Deserialize(fs)
+            Me.iloopdir = readarray.Item(0)
+            Me.iloopfreq = readarray.Item(1)
+            Me.FramesPerSecond = readarray.Item(2)
+            readarray.Remove(readarray.Item(0))
+            readarray.Remove(readarray.Item(0))
+            readarray.Remove(readarray.Item(0))
+            Me.iframes = readarray
+        Finally
+            fs.Close()
+        End Try
     End Sub
 
     Sub SaveToFile(ByVal path As String, ByVal filemode As IO.FileMode)
         Dim fs As New IO.FileStream(path, filemode, IO.FileAccess.ReadWrite, IO.FileShare.None)
-        Dim f As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
-        ' Copies the list so that inserting the three headers does not change Frames itself.
-        Dim writeout As New System.Collections.ArrayList(Me.Frames)
-        ' File layout is item 0 direction, item 1 frequency, item 2 frames per second, then the
-        ' bitmaps in order. The loading constructors depend on this order.
-        writeout.Insert(0, Me.LoopDirection)
-        writeout.Insert(1, Me.LoopFrequency)
-        writeout.Insert(2, Me.FramesPerSecond)
-        f.Serialize(fs, writeout)
-        fs.Close()
+        Try
+            Dim f As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+            ' Copies the list so that inserting the three headers does not change Frames itself.
+            Dim writeout As New System.Collections.ArrayList(Me.Frames)
+            ' File layout is item 0 direction, item 1 frequency, item 2 frames per second, then the
+            ' bitmaps in order. The loading constructors depend on this order.
+            writeout.Insert(0, Me.LoopDirection)
+            writeout.Insert(1, Me.LoopFrequency)
+            writeout.Insert(2, Me.FramesPerSecond)
+            f.Serialize(fs, writeout)
+        Finally
+            fs.Close()
+        End Try
     End Sub
 
     ''' <summary>
     ''' Allows only the types that a sequence file written by SaveToFile contains. Any other type
-    ''' name stops deserialization with an exception.
+    ''' name stops deserialization with an exception. PelroRo reads sequence files through it too.
     ''' </summary>
-    Private Class FrameFileBinder
+    Public Class FrameFileBinder
         Inherits System.Runtime.Serialization.SerializationBinder
 
         Public Overrides Function BindToType(ByVal assemblyName As String, ByVal typeName As String) As Type
