@@ -47,6 +47,14 @@ Public Class MessageBoxTests
     End Sub
 
     <Fact>
+    Sub ABoxClosedWithoutAButtonAnswersNone()
+        AnswerModal(Function(box) Press(box, "enter"))
+        Assert.Equal(MsgboxResult.Ok, Functions.MsgBox("Prompt"))
+        AnswerModal(AddressOf Dismiss)
+        Assert.Equal(MsgboxResult.None, Functions.MsgBox("Prompt", MessageBoxStyle.YesNo, "Title"))
+    End Sub
+
+    <Fact>
     Sub UsesTheSkinACallerSets()
         Dim own = MessageBoxSkin
         Dim skin As New InterfaceSkin

@@ -452,14 +452,22 @@ Public Class ControlsTests
         Dim r = GenerateRegion(b, 0.5)
         Assert.True(r.IsVisible(3, 0) And r.IsVisible(0, 1))
         Assert.False(r.IsVisible(0, 0) Or r.IsVisible(3, 1) Or r.IsVisible(4, 0))
+        Dim opaque As New Bitmap(2, 1, Imaging.PixelFormat.Format24bppRgb)
+        Graphics.FromImage(opaque).Clear(Color.White)
+        Assert.True(GenerateRegion(opaque, 0.5).IsVisible(1, 0))
 
         Dim t = SafeTile(b, New Size(9, 3))
         Assert.Equal(New Size(9, 3), t.Size)
         Assert.Equal(Color.Red.ToArgb, t.GetPixel(7, 0).ToArgb)
         Assert.Equal(Color.Red.ToArgb, t.GetPixel(4, 1).ToArgb)
 
-        Dim glyphs = LoadGlyphsFromDTISfile(SavedSequence(3, 10))
+        Dim p = SavedSequence(3, 10)
+        Dim glyphs As GlyphList
+        Using reader As New IO.FileStream(p, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
+            glyphs = LoadGlyphsFromDTISfile(p)
+        End Using
         Assert.Equal(3, glyphs.Count)
         Assert.Equal(120, glyphs(2).GetPixel(0, 0).R)
+        Assert.Throws(Of Runtime.Serialization.SerializationException)(Function() LoadGlyphsFromDTISfile(ForeignSequence()))
     End Sub
 End Class

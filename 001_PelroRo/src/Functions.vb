@@ -36,8 +36,9 @@ Public Module Functions
         Dim abc As Integer
         Dim ghi As Integer
 
-        'Getting pixeldata and IntPtr
-        bmpData = tmpBMP.LockBits(New Rectangle(0, 0, bmp.Width, bmp.Height), Imaging.ImageLockMode.ReadWrite, bmp.PixelFormat)
+        'Getting pixeldata and IntPtr, as 32-bit ARGB whatever the bitmap's own format, so each
+        'pixel is one Integer and the rows have no padding
+        bmpData = tmpBMP.LockBits(New Rectangle(0, 0, bmp.Width, bmp.Height), Imaging.ImageLockMode.ReadOnly, Imaging.PixelFormat.Format32bppArgb)
         ptr = bmpData.Scan0
         NumPixels = bmp.Width * bmp.Height
         ReDim PixelArray(NumPixels)
@@ -80,14 +81,18 @@ Public Module Functions
         Dim [DTI] As New GlyphList
         Dim bf As Runtime.Serialization.Formatters.Binary.BinaryFormatter
 
-        fs = New IO.FileStream(DTISfile, IO.FileMode.Open, IO.FileAccess.ReadWrite, IO.FileShare.None)
-        bf = New Runtime.Serialization.Formatters.Binary.BinaryFormatter()
-        arlist = CType(bf.Deserialize(fs), ArrayList)
-        arlist.Remove(arlist(0))
-        arlist.Remove(arlist(0))
-        arlist.Remove(arlist(0))
-
-        fs.Close()
+        fs = New IO.FileStream(DTISfile, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
+        Try
+            bf = New Runtime.Serialization.Formatters.Binary.BinaryFormatter()
+            ' Only the types that a sequence file holds are read; any other stops with an exception.
+            bf.Binder = New DTISlib.Sequence.FrameFileBinder()
+            arlist = CType(bf.Deserialize(fs), ArrayList)
+            arlist.Remove(arlist(0))
+            arlist.Remove(arlist(0))
+            arlist.Remove(arlist(0))
+        Finally
+            fs.Close()
+        End Try
         Dim tmpobj As Object
         For Each tmpobj In arlist
             [DTI].Add(CType(tmpobj, Bitmap))
@@ -236,6 +241,8 @@ Public Module Functions
         Dim g As Graphics = Graphics.FromImage(final)
         Dim bsh As New TextureBrush(orig, Drawing2D.WrapMode.Tile)
         g.FillRectangle(bsh, 0, 0, newsize.Width, newsize.Height)
+        bsh.Dispose()
+        g.Dispose()
         Return final
     End Function
     Public Function MsgBox(ByVal Prompt As String) As MsgboxResult
@@ -259,6 +266,8 @@ Public Module Functions
 
         Try
             buts = Buttons
+            ' A box closed without a button answers None, not the last box's answer.
+            result = DialogResult.None
             Dim skin As InterfaceSkin = MessageBoxSkin
             Dim sf As New StringFormat()
             sf.FormatFlags = StringFormatFlags.NoClip Or StringFormatFlags.FitBlackBox
@@ -273,6 +282,7 @@ Public Module Functions
             otl.Y = skin.TextBayLocation.Y
             otl.X = skin.TextBayLocation.X + cropat + skin.TextBayRightCorner.Width
             g.DrawImage(SafeTile(skin.TextBayOuterTile, New Size(skin.WindowGlyph.Width - (otl.X + skin.TextBayOuterTileRightMargin), skin.TextBayHeight)), otl)
+            g.Dispose()
             frm = New BlendForm(wg)
             but = New BlendButton
             secondarybut = New BlendButton
