@@ -168,6 +168,15 @@ Public Class BlendControlTests
         bc.MouseTransparent = False
         Assert.True(hit.Visible)
 
+        bc.Hide()
+        Dim clickable = False
+        AnswerModal(Function(box)
+                        clickable = hit.Visible
+                        Return Dismiss(box)
+                    End Function)
+        bc.ShowDialog()
+        Assert.True(clickable)
+
         Assert.Same(bc, bc.FromHandle(CType(bc.HWnd, IntPtr)))
         bc.Dispose()
         Assert.True(hit.IsDisposed)
@@ -256,6 +265,18 @@ Public Class AnimationTests
         bc.SetAnimation(Glyphs(Color.Red, Color.Lime, Color.Blue), 10, AnimationType.PlayOnce)
         Assert.True(Pump(Function() Not bc.IsAnimating))
         Assert.Equal(Color.Blue.ToArgb, bc.LastBitmap.GetPixel(3, 3).ToArgb)
+    End Sub
+
+    <Fact>
+    Sub PlayOnceStartedPastTheEndOfItsGlyphsStops()
+        Dim form As New BlendForm(Solid(60, 60, Color.Blue))
+        Dim bc As New BlendControl
+        bc.Parent = form
+        bc.SetAnimation(Glyphs(Color.Red, Color.Lime, Color.Blue, Color.Yellow), 10, AnimationType.PlayForever)
+        Assert.True(Pump(Function() bc.LastBitmap IsNot Nothing AndAlso bc.LastBitmap.GetPixel(3, 3).ToArgb = Color.Yellow.ToArgb))
+        bc.SetAnimation(Glyphs(Color.Red, Color.Lime), 10, AnimationType.PlayOnce)
+        Assert.True(Pump(Function() Not bc.IsAnimating))
+        Assert.Equal(Color.Yellow.ToArgb, bc.LastBitmap.GetPixel(3, 3).ToArgb)
     End Sub
 End Class
 

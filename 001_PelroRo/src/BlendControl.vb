@@ -137,8 +137,10 @@ Public Class BlendControl
     ''' Displays this BlendControl as a modal dialog box with no owner window. 
     ''' </summary>
     Public Sub ShowDialog()
-        Me.ac.ShowDialog()
+        ' The hit-test window is shown first, since the modal call returns only once the dialog
+        ' has closed.
         Me.ac.HitTest.Show()
+        Me.ac.ShowDialog()
     End Sub
 
     Public Property Hidden() As Boolean
@@ -155,10 +157,8 @@ Public Class BlendControl
         End Set
     End Property
 
-    ''' <summary>
-    ''' Show does not clear ihidden; only the Hidden setter does.
-    ''' </summary>
     Public Sub Show()
+        Me.ihidden = False
         Me.api.iSafeShowWindow(Me.HWnd)
         Me.ac.SafeShow()
         ' While mouse transparent, the hit-test window stays hidden, so clicks reach whatever lies
@@ -240,8 +240,9 @@ Public Class BlendControl
             Else
                 Me.aniPOS += 1
                 ' A one-time animation stops after its last glyph, which stays on screen, and the
-                ' position is reset for the next run.
-                If Me.aniPOS = Me.aniGlyphs.Count Then
+                ' position is reset for the next run. A position already past a shorter list, left
+                ' by an earlier animation, stops it too.
+                If Me.aniPOS >= Me.aniGlyphs.Count Then
                     Me.AniTimer.Stop()
                     Me.aniPOS = 0
                     Me.animating = False
@@ -271,13 +272,14 @@ Public Class BlendControl
             Return Me.drawnsize
         End Get
         Set(ByVal Value As Size)
-            Dim bit As New Bitmap(Value.Width, Value.Height)
             ' SpecialPaint leaves LastBitmap unchanged, so repeated resizes always tile the last
             ' painted glyph rather than an already tiled copy.
-            bit = Functions.SafeTile(Me.LastBitmap, Value)
+            Dim bit As Bitmap = Functions.SafeTile(Me.LastBitmap, Value)
 
-            ' RegionChanged is True because a new size changes the shape.
+            ' RegionChanged is True because a new size changes the shape. The tiled copy is not
+            ' kept once it is drawn.
             Me.SpecialPaint(bit, True)
+            bit.Dispose()
         End Set
     End Property
 
@@ -557,6 +559,8 @@ Public Class BlendControl
     End Sub
 
     Public Sub Dispose()
+        Me.tim.Dispose()
+        Me.AniTimer.Dispose()
         Me.hitevents.Dispose()
         Me.ac.Dispose()
         Me.ac.Close()

@@ -176,6 +176,7 @@ Class BlendControlBase
         HitTest.Region = New Region(Path)
 
         Bmp.UnlockBits(bmpDATA)
+        gr.Dispose()
     End Sub
 
     ''' <summary>

@@ -68,7 +68,6 @@ Public Class WindowsControlHost
         End Get
         Set(value As Boolean)
             ihidden = value
-            ' Show does not clear ihidden itself, so the flag is updated here before calling it.
             If Not ihidden Then
                 Me.Show()
             Else
@@ -209,6 +208,7 @@ Public Class WindowsControlHost
     End Property
 
     Public Shadows Sub Show()
+        ihidden = False
         ' StartingOpacity is applied only on the first Show while firstshow is set. Later shows
         ' keep the current Opacity.
         If firstshow Then
