@@ -81,6 +81,9 @@ Public Class BlendFormTests
         Assert.Equal(0.5, form.Opacity)
         Assert.Equal(0.5, bc.Opacity)
         Assert.Equal(0.5, host.Opacity, 2)
+        form.StartingOpacity = 0.4
+        Assert.Equal(0.4, form.Opacity, 6)
+        form.GlobalOpacity = form.Opacity
 
         form.Hide(True)
         Assert.False(window.Visible)
@@ -462,6 +465,12 @@ Public Class ControlsTests
         AddHandler bc2.BroughtToFront, Sub() fronts += 1
         group.BringToFront()
         Assert.Equal(1, fronts)
+
+        group.Show()
+        group.SendToBack()
+        Dim window As Form = Control.FromHandle(form.HWnd)
+        Dim depth = Function(b As BlendControl) window.Controls.GetChildIndex(Control.FromHandle(CType(b.BaseHWnd, IntPtr)))
+        Assert.True(depth(bc) > depth(bc2))
         form.Close()
     End Sub
 

@@ -271,10 +271,10 @@ Public Class BlendForm
         Set(ByVal Value As Double)
             ' The value is expected as a fraction from 0 to 1 and is kept already scaled to the
             ' 0-255 byte range that Show passes on its first call, so 0.4 is stored as 102. The
-            ' getter returns that scaled number, not the fraction.
+            ' getter returns that scaled number, not the fraction; Opacity keeps the fraction.
             Value = Value * 255
             startopac = Value
-            opac = Value
+            opac = Value / 255
         End Set
     End Property
     Public ReadOnly Property HWnd()

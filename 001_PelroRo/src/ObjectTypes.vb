@@ -52,8 +52,13 @@ Public Class BlendGroup
         Next
     End Sub
 
+    ''' <summary>
+    ''' Members are sent back from the last to the first, so the first member ends up at the very
+    ''' back and the group keeps its own stacking order.
+    ''' </summary>
     Public Sub SendToBack()
-        For Each ob As BlendObject In Me.Controls
+        For i As Integer = Me.Controls.Count - 1 To 0 Step -1
+            Dim ob As BlendObject = Me.Controls(i)
             If ob.Type = ObjectType.BlendControl Then ob.BlendControl().SendToBack()
             If ob.Type = ObjectType.WindowsControlHost Then ob.WindowsControlHost().SendToBack()
             If ob.Type = ObjectType.BlendGroup Then ob.BlendGroup().SendToBack()
