@@ -291,6 +291,7 @@ Public Class ControlsTests
         b.States_Normal.Glyphs(0) = Solid(30, 16, Color.White)
         b.States_MouseOver.Glyphs(0) = Solid(30, 16, Color.Yellow)
         b.States_MouseDown.Glyphs(0) = Solid(30, 16, Color.Gray)
+        b.States_Disabled.Glyphs(0) = Solid(30, 16, Color.Silver)
         b.States_MouseOver.TextOffset = New Point(1, 0)
         b.Parent = form
         b.Text = "II"
@@ -313,8 +314,8 @@ Public Class ControlsTests
 
         b.Enabled = False
         Raise(hit, "OnMouseEnter", EventArgs.Empty)
-        Assert.Equal(States.Normal, b.ButtonState)
-        Assert.Equal(Color.White.ToArgb, b.LastBitmap.GetPixel(0, 0).ToArgb)
+        Assert.Equal(States.Disabled, b.ButtonState)
+        Assert.Equal(Color.Silver.ToArgb, b.LastBitmap.GetPixel(0, 0).ToArgb)
     End Sub
 
     <Fact>

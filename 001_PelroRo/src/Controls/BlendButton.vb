@@ -80,6 +80,12 @@ Public Class BlendButton
         End Get
         Set(ByVal value As Boolean)
             en = value
+            ' A disabled button shows its Disabled state; enabling it again returns it to Normal.
+            If en = False Then
+                bs = States.Disabled
+            ElseIf bs = States.Disabled Then
+                bs = States.Normal
+            End If
             RaiseEvent EnabledChanged()
 
         End Set
@@ -142,6 +148,7 @@ Public Class BlendButton
         offset.Y = (obj.Height - sz.Height) / 2
         pen = New Pen(drawtcolor.Color, 1)
         gr.DrawString(Text, drawtcolor.Font, pen.Brush, offset.X + drawtcolor.TextOffset.X, offset.Y + drawtcolor.TextOffset.Y, StringFormat.GenericTypographic)
+        pen.Dispose()
 
         gr.Dispose()
         Paint(obj, True)
@@ -153,6 +160,10 @@ Public Class BlendButton
         Dim gr As Graphics = Graphics.FromImage(obj)
 
         Dim drawtcolor As ButtonState = Me.States_Normal
+        ' The text takes the font, colour and offset of the state that is playing.
+        If bs = States.MouseOver Then drawtcolor = Me.States_MouseOver
+        If bs = States.MouseDown Then drawtcolor = Me.States_MouseDown
+        If bs = States.Disabled Then drawtcolor = Me.States_Disabled
 
         Dim sz As SizeF = gr.MeasureString(Text, drawtcolor.Font, obj.Size, StringFormat.GenericTypographic)
 
@@ -161,6 +172,7 @@ Public Class BlendButton
         offset.Y = (obj.Height - sz.Height) / 2
         pen = New Pen(drawtcolor.Color, 1)
         gr.DrawString(Text, drawtcolor.Font, pen.Brush, offset.X + drawtcolor.TextOffset.X, offset.Y + drawtcolor.TextOffset.Y, StringFormat.GenericTypographic)
+        pen.Dispose()
 
         gr.Dispose()
         AnimationOverlay = obj

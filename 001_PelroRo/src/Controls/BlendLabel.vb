@@ -157,7 +157,7 @@ Partial Public Class BlendLabel
         End Get
         Set(ByVal Value As StringFormat)
             iformat = Value
-            RaiseEvent TextChanged()
+            RaiseEvent FormatChanged()
 
         End Set
     End Property
