@@ -155,6 +155,9 @@ Public Class DesignerToolTests
         f.ComboBox1.SelectedItem = glyph
         Assert.Equal("30,25,60,50", Fields())
         Assert.False(f.TextBox1.Enabled Or f.TextBox2.Enabled Or f.TextBox3.Enabled Or f.TextBox4.Enabled)
+        GetType(Form1).GetMethod("LockUnlockToolStripMenuItem_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {Nothing, EventArgs.Empty})
+        Assert.False(glyph.locked)
+        Assert.True(f.TextBox1.Enabled And f.TextBox2.Enabled And f.TextBox3.Enabled And f.TextBox4.Enabled)
         f.Close()
     End Sub
 
@@ -221,6 +224,9 @@ Public Class DesignerToolTests
     <Fact>
     Sub ContextMenuCommandsChangeTheSelection()
         Canvas()
+        For Each item In {f.BringForwardToolStripMenuItem, f.SendBackwardToolStripMenuItem, f.BringToFrontToolStripMenuItem, f.SendToBackToolStripMenuItem, f.SetOpacityToolStripMenuItem, f.SetBackColorToolStripMenuItem}
+            item.PerformClick()
+        Next
         Dim label = MakeLabel("Hi")
         Dim seen As New List(Of String)
         AddHandler label.BroughtForward, Sub() seen.Add("forward")
@@ -251,6 +257,14 @@ Public Class DesignerToolTests
         Assert.Equal(Color.Red.ToArgb, label.TextColor.ToArgb)
 
         Dim rect = MakeRect()
+        Dim answers = AnswerModal(Function(box)
+                                      If box.Controls.OfType(Of TextBox).Any Then Return Not Reply(box, "OK", "x")
+                                      Return Dismiss(box)
+                                  End Function)
+        Dim err = Record.Exception(Sub() f.SetOpacityToolStripMenuItem.PerformClick())
+        answers.Stop()
+        Assert.Null(err)
+        Assert.Equal(0.99, rect.Opacity, 2)
         AnswerModal(Function(box)
                         Dim swatch = box.Controls.OfType(Of Control).First(Function(c) c.GetType.Name = "BaseColorControl").Controls(5)
                         Raise(swatch, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))

@@ -313,7 +313,9 @@ Public Class Form1
                         ObjectToLabel(obj).locked = False
                     End If
                 End Try
-                If Not ObjectToEnumeratedBlendControl(obj).locked Then
+                ' The fields follow the state just set. For a label this cast throws, after the
+                ' Catch above has set its state and fields.
+                If ObjectToEnumeratedBlendControl(obj).locked Then
                     TextBox1.Enabled = False
                     TextBox2.Enabled = False
                     TextBox3.Enabled = False
@@ -347,9 +349,10 @@ Public Class Form1
     End Sub
 
     Private Sub BringForwardToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BringForwardToolStripMenuItem.Click
-        ' Requires a selection. With selectedobject Nothing, reading Type throws, and there is no
-        ' Try here. Any Type other than BlendControl is treated as a WindowsControlHost.
+        ' Does nothing until an element is selected. Any Type other than BlendControl is treated
+        ' as a WindowsControlHost.
         Dim obj As BlendObject = selectedobject
+        If obj Is Nothing Then Return
         If obj.Type = ObjectType.BlendControl Then
             obj.BlendControl.BringForward()
         Else
@@ -358,6 +361,7 @@ Public Class Form1
     End Sub
     Private Sub SendBackwardToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SendBackwardToolStripMenuItem.Click
         Dim obj As BlendObject = selectedobject
+        If obj Is Nothing Then Return
         If obj.Type = ObjectType.BlendControl Then
             obj.BlendControl.SendBackward()
         Else
@@ -366,6 +370,7 @@ Public Class Form1
     End Sub
     Private Sub BringToFrontToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BringToFrontToolStripMenuItem.Click
         Dim obj As BlendObject = selectedobject
+        If obj Is Nothing Then Return
         If obj.Type = ObjectType.BlendControl Then
             obj.BlendControl.BringToFront()
         Else
@@ -374,6 +379,7 @@ Public Class Form1
     End Sub
     Private Sub SendToBackToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SendToBackToolStripMenuItem.Click
         Dim obj As BlendObject = selectedobject
+        If obj Is Nothing Then Return
         If obj.Type = ObjectType.BlendControl Then
             obj.BlendControl.SendToBack()
         Else
@@ -382,6 +388,7 @@ Public Class Form1
     End Sub
     Private Sub SetOpacityToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SetOpacityToolStripMenuItem.Click
         Dim obj As BlendObject = selectedobject
+        If obj Is Nothing Then Return
         If obj.Type = ObjectType.BlendControl Then
             Try
                 ' The reply is converted implicitly to Double using the current culture.
@@ -392,12 +399,17 @@ Public Class Form1
                 MsgBox(ex.Message)
             End Try
         ElseIf obj.Type = ObjectType.WindowsControlHost Then
-            Dim s As String = InputBox("Please enter a decimal value between 0 and 1 to indicate the opacity of this object. The current opacity level is " & obj.WindowsControlHost.Opacity.ToString)
-            DirectCast(obj.WindowsControlHost, EnumeratedControlHost).Opacity = s
+            Try
+                Dim s As String = InputBox("Please enter a decimal value between 0 and 1 to indicate the opacity of this object. The current opacity level is " & obj.WindowsControlHost.Opacity.ToString)
+                DirectCast(obj.WindowsControlHost, EnumeratedControlHost).Opacity = s
+            Catch ex As Exception
+                MsgBox(ex.Message)
+            End Try
         End If
     End Sub
     Private Sub SetBackColorToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SetBackColorToolStripMenuItem.Click
         Dim obj As BlendObject = selectedobject
+        If obj Is Nothing Then Return
         If obj.Type = ObjectType.BlendControl Then
             MsgBox("This property is only valid for RECT's")
         Else
@@ -434,7 +446,7 @@ Public Class Form1
     Private Sub SetFontToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SetFontToolStripMenuItem.Click
         Try
             Dim fd As New FontDialog
-            fd.ShowDialog()
+            If fd.ShowDialog() = Windows.Forms.DialogResult.Cancel Then Return
             ObjectToLabel(selectedobject).Font = fd.Font
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -442,10 +454,10 @@ Public Class Form1
     End Sub
     Private Sub SetTextColorToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SetTextColorToolStripMenuItem.Click
         Try
-            ColorDialog1.ShowDialog()
+            If ColorDialog1.ShowDialog() = Windows.Forms.DialogResult.Cancel Then Return
             ObjectToLabel(selectedobject).TextColor = ColorDialog1.Color
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
     End Sub
 
