@@ -51,13 +51,12 @@ namespace DTIScompiler
                     // Frames are packed in file-name order, whatever order the folder lists them in.
                     foreach (string sFile in sfiles.OrderBy(f => f, StringComparer.OrdinalIgnoreCase))
                     {
-                        // Strips the directory prefix so only the file name part is echoed; this
-                        // assumes GetFiles returns paths that begin with the text exactly as
-                        // typed.
-                        Console.WriteLine(sFile.Remove(0, sDirectory.Length));
-                        // Copies each loaded image into a new Bitmap; the Image returned by
-                        // FromFile is never disposed, so its file handle stays open.
-                        bmps.Add(new Bitmap(Image.FromFile(sFile)));
+                        // Echoes only the file name, however the directory was typed.
+                        Console.WriteLine(System.IO.Path.GetFileName(sFile));
+                        // Copies each loaded image into a new Bitmap, then releases the loaded
+                        // image and its file.
+                        using (Image loaded = Image.FromFile(sFile))
+                            bmps.Add(new Bitmap(loaded));
                     }
 
                     // create the sequence
@@ -74,9 +73,10 @@ namespace DTIScompiler
                     Console.WriteLine("1 = Backwards");
                     Console.WriteLine("2 = FowardsBackwards");
                     Console.WriteLine("3 = BackwardsFowards");
-                    // The number typed is cast straight to the enum; a value outside 0 to 3 is not
-                    // rejected here.
+                    // A number outside the list is refused, which starts the prompts again.
                     oSeq.LoopDirection = (Sequence.ilooptype)Conversions.ToInteger(Console.ReadLine());
+                    if (!Enum.IsDefined(typeof(Sequence.ilooptype), oSeq.LoopDirection))
+                        throw new ArgumentException("The loop direction must be 0, 1, 2 or 3.");
 
                     // set loop frequency
                     Console.WriteLine("Please specify the loopfrequency for this sequence.");
@@ -84,8 +84,9 @@ namespace DTIScompiler
                     Console.WriteLine("0 = Play Once");
                     Console.WriteLine("1 = Play Forever");
 
-                    // Only 0 and 1 are listed, but any integer is cast without a range check.
                     oSeq.LoopFrequency = (Sequence.ilooptype2)Conversions.ToInteger(Console.ReadLine());
+                    if (!Enum.IsDefined(typeof(Sequence.ilooptype2), oSeq.LoopFrequency))
+                        throw new ArgumentException("The loop frequency must be 0 or 1.");
 
                     // set fps
                     Console.WriteLine("Please enter the Frames Per Second for this sequence.");
