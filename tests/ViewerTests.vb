@@ -29,7 +29,7 @@ Public Class ViewerTests
         AddHandler f.Panel1.Paint, Sub() paints += 1
         f.OpenFileDialog1.FileName = p
         Raise(f.OpenFileDialog1, "OnFileOk", New ComponentModel.CancelEventArgs)
-        Dim seq As Sequence = Member(f, "i")
+        Dim seq As Sequence = Member(f, "sequence")
         Assert.True(Pump(Function() seq.Position = 2 AndAlso paints >= 2))
 
         f.ToolStripButton3.PerformClick()

@@ -1,6 +1,6 @@
 Public Class Form1
     Private img1 As System.Drawing.Bitmap = Nothing
-    WithEvents i As DTISlib.Sequence
+    WithEvents sequence As DTISlib.Sequence
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         MsgBox("Note: this viewer utility has a known flickering bug which is due to the unstable nature of the .NET Framework's control library. You will not experience such flickering when you load DTIS animations into PelroRo.", MsgBoxStyle.Information, "Welcome")
@@ -9,16 +9,16 @@ Public Class Form1
 
     Private Sub Form1_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Panel1.Paint
         Try
-            ' Before any file is opened, i is Nothing, so this throws and the catch leaves the
-            ' panel blank white. Frames are drawn at a fixed (100, 100) offset.
-            e.Graphics.DrawImage(i.CurrentFrame, New Point(100, 100))
+            ' Before any file is opened, sequence is Nothing, so this throws and the catch leaves
+            ' the panel blank white. Frames are drawn at a fixed (100, 100) offset.
+            e.Graphics.DrawImage(sequence.CurrentFrame, New Point(100, 100))
         Catch ex As Exception
 
         End Try
 
     End Sub
 
-    Private Sub i_FrameChanged(ByVal Position As Integer) Handles i.FrameChanged
+    Private Sub sequence_FrameChanged(ByVal Position As Integer) Handles sequence.FrameChanged
         Panel1.Refresh()
 
     End Sub
@@ -30,8 +30,8 @@ Public Class Form1
 
     Private Sub OpenFileDialog1_FileOk(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles OpenFileDialog1.FileOk
         ' Assigning the WithEvents field moves the FrameChanged handler onto the new sequence.
-        i = New DTISlib.Sequence(OpenFileDialog1.FileName)
-        i.Start()
+        sequence = New DTISlib.Sequence(OpenFileDialog1.FileName)
+        sequence.Start()
     End Sub
 
 
@@ -42,7 +42,7 @@ Public Class Form1
     Private Sub ToolStripButton3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton3.Click
         Try
             ' If Pause throws, for example with no file loaded, the step buttons stay disabled.
-            i.Pause()
+            sequence.Pause()
 
             ToolStripButton4.Enabled = True
             ToolStripButton5.Enabled = True
@@ -57,7 +57,7 @@ Public Class Form1
     Private Sub ToolStripButton2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton2.Click
         Try
             ' The step buttons are disabled only after Start succeeds.
-            i.Start()
+            sequence.Start()
 
 
             ToolStripButton4.Enabled = False
@@ -69,7 +69,7 @@ Public Class Form1
 
     Private Sub ToolStripButton4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton4.Click
         Try
-            i.NextFrame()
+            sequence.NextFrame()
         Catch ex As Exception
 
         End Try
@@ -77,7 +77,7 @@ Public Class Form1
 
     Private Sub ToolStripButton5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton5.Click
         Try
-            i.PreviousFrame()
+            sequence.PreviousFrame()
         Catch ex As Exception
 
         End Try
