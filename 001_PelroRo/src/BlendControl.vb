@@ -1,7 +1,7 @@
 Public Class BlendControl
     Inherits BlendObject
 
-    Private WithEvents ac As BlendControlBase
+    Private WithEvents bc As BlendControlBase
     Private WithEvents iparent As BlendForm
     Private WithEvents api As Win32
 
@@ -33,8 +33,8 @@ Public Class BlendControl
     Private imousetransparent As Boolean
 
     Public Sub New()
-        Me.ac = New BlendControlBase
-        Me.hitevents = Me.ac.HitTest
+        Me.bc = New BlendControlBase
+        Me.hitevents = Me.bc.HitTest
         Me.api = New Win32
         Me.tim = New Timer
         Me.AniTimer = New Timer
@@ -47,15 +47,15 @@ Public Class BlendControl
     ''' This changes only the hit-test area, not the drawn image.
     ''' </summary>
     Public Sub SetRegion(ByVal reg As Region)
-        Me.ac.HitTest.Region = reg
+        Me.bc.HitTest.Region = reg
     End Sub
 
     Public Property Cursor() As Windows.Forms.Cursor
         Get
-            Return Me.ac.HitTest.Cursor
+            Return Me.bc.HitTest.Cursor
         End Get
         Set(ByVal Value As Windows.Forms.Cursor)
-            Me.ac.HitTest.Cursor = Value
+            Me.bc.HitTest.Cursor = Value
         End Set
     End Property
 
@@ -82,10 +82,10 @@ Public Class BlendControl
 
     Public Property TransparencyBuffer() As Double
         Get
-            Return Me.ac.transbuff
+            Return Me.bc.transbuff
         End Get
         Set(ByVal Value As Double)
-            Me.ac.transbuff = Value
+            Me.bc.transbuff = Value
         End Set
     End Property
 
@@ -139,8 +139,8 @@ Public Class BlendControl
     Public Sub ShowDialog()
         ' The hit-test window is shown first, since the modal call returns only once the dialog
         ' has closed.
-        Me.ac.HitTest.Show()
-        Me.ac.ShowDialog()
+        Me.bc.HitTest.Show()
+        Me.bc.ShowDialog()
     End Sub
 
     Public Property Hidden() As Boolean
@@ -160,12 +160,12 @@ Public Class BlendControl
     Public Sub Show()
         Me.ihidden = False
         Me.api.iSafeShowWindow(Me.HWnd)
-        Me.ac.SafeShow()
+        Me.bc.SafeShow()
         ' While mouse transparent, the hit-test window stays hidden, so clicks reach whatever lies
         ' beneath.
         If Me.imousetransparent Then
         Else
-            Me.ac.HitTest.Show()
+            Me.bc.HitTest.Show()
         End If
         RaiseEvent OnShow()
     End Sub
@@ -173,8 +173,8 @@ Public Class BlendControl
     Public Event OnShow()
 
     Public Sub Hide()
-        Me.ac.Visible = False
-        Me.ac.HitTest.Visible = False
+        Me.bc.Visible = False
+        Me.bc.HitTest.Visible = False
         Me.ihidden = True
         RaiseEvent OnHide()
     End Sub
@@ -183,7 +183,7 @@ Public Class BlendControl
         Try
             ' Opacity 0 to 1 maps to an alpha byte: 0.5 gives 127.5, which CByte rounds to 128. A
             ' value outside 0 to 1 overflows CByte, the exception is caught, and nothing is drawn.
-            Me.ac.SetBitmap(Glyph, CByte(Me.opac * 255), RegionChanged)
+            Me.bc.SetBitmap(Glyph, CByte(Me.opac * 255), RegionChanged)
             ' This is stored only after SetBitmap succeeds, so LastBitmap is always the last glyph
             ' actually painted through Paint.
             Me.bit = Glyph
@@ -199,7 +199,7 @@ Public Class BlendControl
     ''' </summary>
     Private Sub SpecialPaint(ByVal Glyph As Bitmap, ByVal RegionChanged As Boolean)
         Try
-            Me.ac.SetBitmap(Glyph, CByte(Me.opac * 255), RegionChanged)
+            Me.bc.SetBitmap(Glyph, CByte(Me.opac * 255), RegionChanged)
             Me.drawnsize = Glyph.Size
         Catch ex As Exception
 
@@ -219,9 +219,8 @@ Public Class BlendControl
                     Me.aniPOS = 0
                 End If
                 Try
-                    Dim bit As Bitmap = Nothing
                     ' Drawing on a copy keeps the overlay out of the glyphs held in the list.
-                    bit = New Bitmap(Me.aniGlyphs(Me.aniPOS))
+                    Dim bit As New Bitmap(Me.aniGlyphs(Me.aniPOS))
                     Dim g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(bit)
                     Try
                         ' The overlay is stretched over the whole frame. If AnimationOverlay is
@@ -247,8 +246,7 @@ Public Class BlendControl
                     Me.aniPOS = 0
                     Me.animating = False
                 Else
-                    Dim bit As Bitmap = Nothing
-                    bit = New Bitmap(Me.aniGlyphs(Me.aniPOS))
+                    Dim bit As New Bitmap(Me.aniGlyphs(Me.aniPOS))
                     Dim g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(bit)
                     Try
                         g.DrawImage(Me.AnimationOverlay, New Rectangle(0, 0, bit.Width, bit.Height))
@@ -334,8 +332,8 @@ Public Class BlendControl
     ''' </summary>
     Public Sub SendToBack()
         Try
-            Me.api.iSendToBack(Me.ac)
-            Me.ac.HitTest.SendToBack()
+            Me.api.iSendToBack(Me.bc)
+            Me.bc.HitTest.SendToBack()
             RaiseEvent SentToBack()
         Catch ex As Exception
 
@@ -344,8 +342,8 @@ Public Class BlendControl
 
     Public Sub BringToFront()
         Try
-            Me.api.iBringToFront(Me.ac)
-            Me.ac.HitTest.BringToFront()
+            Me.api.iBringToFront(Me.bc)
+            Me.bc.HitTest.BringToFront()
             RaiseEvent BroughtToFront()
         Catch ex As Exception
 
@@ -354,8 +352,8 @@ Public Class BlendControl
 
     Public Sub BringForward()
         Try
-            Me.api.iBringForward(Me.ac)
-            Me.api.iBringForward(Me.ac.HitTest)
+            Me.api.iBringForward(Me.bc)
+            Me.api.iBringForward(Me.bc.HitTest)
             RaiseEvent BroughtForward()
         Catch ex As Exception
 
@@ -364,8 +362,8 @@ Public Class BlendControl
 
     Public Sub SendBackward()
         Try
-            Me.api.iSendBackward(Me.ac)
-            Me.api.iSendBackward(Me.ac.HitTest)
+            Me.api.iSendBackward(Me.bc)
+            Me.api.iSendBackward(Me.bc.HitTest)
             RaiseEvent SentBackward()
         Catch ex As Exception
 
@@ -385,7 +383,7 @@ Public Class BlendControl
             ' Once Location has been set, the requested value is returned even if the window was
             ' not moved. Before that, it is derived from the screen positions.
             If Me.usecachedlocation = False Then
-                Return Me.ac.Location - Me.iparent.Location
+                Return Me.bc.Location - Me.iparent.Location
             Else
                 Return Me.cachedlocation
             End If
@@ -399,8 +397,8 @@ Public Class BlendControl
             If Value.X < 0 Or Value.Y < 0 Then
 
             Else
-                Me.ac.Location = newloc
-                Me.ac.UpdateLocation()
+                Me.bc.Location = newloc
+                Me.bc.UpdateLocation()
             End If
         End Set
     End Property
@@ -411,23 +409,23 @@ Public Class BlendControl
     ''' </summary>
     Public Property DesktopLocation() As System.Drawing.Point
         Get
-            Return Me.ac.Location
+            Return Me.bc.Location
         End Get
         Set(ByVal Value As System.Drawing.Point)
-            Me.ac.Location = Value
+            Me.bc.Location = Value
         End Set
     End Property
 
     Public Function FromHandle(ByVal HWnd As IntPtr) As BlendControl
         ' This rebinds this instance and returns it rather than creating a new one. A handle
         ' belonging to another control type makes the cast throw.
-        Me.ac = CType(Windows.Forms.Control.FromHandle(HWnd), BlendControlBase)
+        Me.bc = CType(Windows.Forms.Control.FromHandle(HWnd), BlendControlBase)
         Return Me
     End Function
 
     Public ReadOnly Property HWnd()
         Get
-            Return Me.ac.Handle
+            Return Me.bc.Handle
         End Get
     End Property
 
@@ -515,11 +513,10 @@ Public Class BlendControl
     Protected Sub OnKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles hitevents.KeyDown
     End Sub
 
-    Protected Sub bf_keydown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles ac.KeyDown
-        ' 262144 is Keys.Alt and 115 is Keys.F4, so this matches Alt+F4 with no other modifier.
-        ' The key press is suppressed before KeyDown is re-raised, so listeners see
-        ' SuppressKeyPress already set.
-        If e.KeyData = 262144 + 115 Then
+    Protected Sub bf_keydown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles bc.KeyDown
+        ' This matches Alt+F4 with no other modifier. The key press is suppressed before KeyDown
+        ' is re-raised, so listeners see SuppressKeyPress already set.
+        If e.KeyData = (Keys.Alt Or Keys.F4) Then
             e.SuppressKeyPress = True
         End If
         RaiseEvent KeyDown(sender, e)
@@ -562,8 +559,8 @@ Public Class BlendControl
         Me.tim.Dispose()
         Me.AniTimer.Dispose()
         Me.hitevents.Dispose()
-        Me.ac.Dispose()
-        Me.ac.Close()
+        Me.bc.Dispose()
+        Me.bc.Close()
         Me.Finalize()
     End Sub
 
