@@ -38,12 +38,10 @@ Class BlendControlBase
         If IsInvisibleToMouseEvents Then
             ' Add the flags to make the window invisible
             ' for mouse and key events
-            Dim LExtendedStyleFlags As Win32.WindowStyles = Win32.WindowStyles.WS_EX_TRANSPARENT
-            SetWindowLong(Me.Handle, GWL_EXSTYLE, GetWindowLong(Me.Handle, GWL_EXSTYLE) Or LExtendedStyleFlags)
+            SetWindowLong(Me.Handle, GWL_EXSTYLE, GetWindowLong(Me.Handle, GWL_EXSTYLE) Or Win32.WindowStyles.WS_EX_TRANSPARENT)
         Else
             ' Return the form to the default state.
-            Dim LExtendedStyleFlags As Win32.WindowStyles = Win32.WindowStyles.WS_EX_TRANSPARENT
-            SetWindowLong(Me.Handle, GWL_EXSTYLE, GetWindowLong(Me.Handle, GWL_EXSTYLE) And Not LExtendedStyleFlags)
+            SetWindowLong(Me.Handle, GWL_EXSTYLE, GetWindowLong(Me.Handle, GWL_EXSTYLE) And Not Win32.WindowStyles.WS_EX_TRANSPARENT)
         End If
     End Sub
 
@@ -53,10 +51,9 @@ Class BlendControlBase
         Me.FormBorderStyle = Windows.Forms.FormBorderStyle.None
         Me.ShowInTaskbar = False
         Me.MaximizeBox = False
-        Dim LExtendedStyleFlags As Win32.WindowStyles = Win32.WindowStyles.WS_EX_TRANSPARENT
         ' Reading Me.Handle here creates the window handle, so the style can be applied before the
         ' form is shown.
-        SetWindowLong(Me.Handle, GWL_EXSTYLE, GetWindowLong(Me.Handle, GWL_EXSTYLE) Or LExtendedStyleFlags)
+        SetWindowLong(Me.Handle, GWL_EXSTYLE, GetWindowLong(Me.Handle, GWL_EXSTYLE) Or Win32.WindowStyles.WS_EX_TRANSPARENT)
         Me.Location = HitTest.Location
 
     End Sub
@@ -139,8 +136,8 @@ Class BlendControlBase
     Private Sub SetRegion(ByVal Bmp As Bitmap)
         Dim Path As New System.Drawing.Drawing2D.GraphicsPath
         Dim gr As Graphics = Me.CreateGraphics
-        Dim r As Long = -1
-        Dim g As Long
+        Dim x As Long = -1
+        Dim y As Long
         Dim Arr() As Integer
         Dim lockReg As New Rectangle(0, 0, Bmp.Width, Bmp.Height)
         Dim bmpDATA As BitmapData = Bmp.LockBits(lockReg, Imaging.ImageLockMode.ReadWrite, Bmp.PixelFormat)
@@ -154,22 +151,20 @@ Class BlendControlBase
 
         Dim TransLevel As Integer = transbuff * 255
 
-        Dim ColorO As Integer
-        Dim xx As Rectangle
+        Dim alpha As Integer
+        Dim pixel As Rectangle
         Dim i As Integer
         For i = 0 To size - 1
-            r += 1
-            If r >= W Then
-                r = 0
-                g += 1
+            x += 1
+            If x >= W Then
+                x = 0
+                y += 1
             End If
-            r = r
-            g = g
             ' In Format32bppArgb the alpha is the top byte, so 0x80FF0000 gives 128.
-            ColorO = Arr(W * g + r) >> 24 And &HFF
-            If ColorO > TransLevel Then
-                xx = New Rectangle(r, g, 1, 1)
-                Path.AddRectangle(xx)
+            alpha = Arr(W * y + x) >> 24 And &HFF
+            If alpha > TransLevel Then
+                pixel = New Rectangle(x, y, 1, 1)
+                Path.AddRectangle(pixel)
             End If
         Next
 
