@@ -31,8 +31,8 @@ Public Class WindowsControlHost
         Type = ObjectType.WindowsControlHost
         firstshow = True
         startopac = 1
-        AddHandler wc.MouseDown, AddressOf BlendControl_MouseDown
-        AddHandler wc.MouseUp, AddressOf BlendControl_MouseUp
+        AddHandler wc.MouseDown, AddressOf wc_MouseDown
+        AddHandler wc.MouseUp, AddressOf wc_MouseUp
     End Sub
 
 
@@ -90,19 +90,14 @@ Public Class WindowsControlHost
     Private usecachedlocation As Boolean
     Private istransparent As Boolean
     Public Sub SetMouseTransparent(ByVal IsInvisibleToMouseEvents As Boolean)
-        Dim wsex As Win32.WindowStyles
-        Dim wsex2 As Win32.WindowStyles
         If IsInvisibleToMouseEvents And istransparent = False Then
 
-            wsex = Win32.WindowStyles.WS_EX_TRANSPARENT
-            SetWindowLong(HWnd, GWL_EXSTYLE, GetWindowLong(HWnd, GWL_EXSTYLE) Or wsex)
+            SetWindowLong(HWnd, GWL_EXSTYLE, GetWindowLong(HWnd, GWL_EXSTYLE) Or Win32.WindowStyles.WS_EX_TRANSPARENT)
             istransparent = True
         ElseIf IsInvisibleToMouseEvents = False And istransparent = True Then
-            wsex2 = Win32.WindowStyles.WS_EX_TRANSPARENT
-
             ' Only False clears it, and only while istransparent is True, which is set only after
             ' this class ORs the bit in, so subtracting removes exactly WS_EX_TRANSPARENT.
-            SetWindowLong(HWnd, GWL_EXSTYLE, GetWindowLong(HWnd, GWL_EXSTYLE) - wsex2)
+            SetWindowLong(HWnd, GWL_EXSTYLE, GetWindowLong(HWnd, GWL_EXSTYLE) - Win32.WindowStyles.WS_EX_TRANSPARENT)
 
             istransparent = False
 
@@ -139,7 +134,7 @@ Public Class WindowsControlHost
         MyBase.Finalize()
     End Sub
 
-    Private Sub BlendControl_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub wc_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         If isdh = True Then
             ' The timer polls Cursor.Position every 3 ms instead of relying on mouse-move events,
             ' so the drag keeps up even when the cursor leaves the window.
@@ -152,7 +147,7 @@ Public Class WindowsControlHost
         End If
     End Sub
 
-    Private Sub BlendControl_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub wc_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
 
         If isdh = True Then
             tim.Stop()
