@@ -40,7 +40,6 @@ Public Class BlendForm
         bf.Activate()
     End Sub
     Public Sub UpdateChildrenFocus(ByVal Caller As BlendObject, ByVal IsFocused As Boolean) 'Handle Focusing in Children
-        Dim b As BlendObject
         Dim newfocus As Boolean
         If IsFocused = False Then
             newfocus = True
@@ -60,7 +59,6 @@ Public Class BlendForm
                 End If
             Next
         End If
-        b = Nothing
         If Caller.Type = ObjectType.WindowsControlHost Then
             For Each Child As BlendObject In Children
                 If Child.Type = ObjectType.WindowsControlHost Then
@@ -71,7 +69,6 @@ Public Class BlendForm
                 End If
             Next
         End If
-        b = Nothing
     End Sub
     Public Property Width() As Integer
         Get
@@ -331,7 +328,6 @@ Public Class BlendForm
         ' press. For a form at (100,100) grabbed at (150,120), with the cursor now at (160,125),
         ' the form goes to (110,105). Going through Location moves the children too.
         Me.Location = oldloc - oldcur + Cursor.Position
-        Dim temp As New Form
     End Sub
     Private Sub chil_ChildRemoved(ByVal child As BlendObject) Handles chil.ChildRemoved
         If child.Type = ObjectType.BlendControl Then
