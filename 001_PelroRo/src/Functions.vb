@@ -11,7 +11,6 @@ Public Module Functions
         'Variables
         Dim bmpData As Imaging.BitmapData
         Dim GP As New GraphicsPath
-        Dim tmpBMP As Bitmap = bmp
 
         Dim NumPixels As Integer
 
@@ -21,10 +20,6 @@ Public Module Functions
         Dim thisRec As Rectangle
         Dim ptr As IntPtr
 
-        Dim X As Integer
-
-        Dim Y As Integer
-
         Dim opaqueness As Integer
         Dim Width As Integer
         Dim Height As Integer
@@ -33,18 +28,18 @@ Public Module Functions
         Dim CX As Long = -1
         Dim CY As Long
 
-        Dim abc As Integer
-        Dim ghi As Integer
+        Dim i As Integer
+        Dim pixel As Integer
 
         'Getting pixeldata and IntPtr, as 32-bit ARGB whatever the bitmap's own format, so each
         'pixel is one Integer and the rows have no padding
-        bmpData = tmpBMP.LockBits(New Rectangle(0, 0, bmp.Width, bmp.Height), Imaging.ImageLockMode.ReadOnly, Imaging.PixelFormat.Format32bppArgb)
+        bmpData = bmp.LockBits(New Rectangle(0, 0, bmp.Width, bmp.Height), Imaging.ImageLockMode.ReadOnly, Imaging.PixelFormat.Format32bppArgb)
         ptr = bmpData.Scan0
         NumPixels = bmp.Width * bmp.Height
         ReDim PixelArray(NumPixels)
 
         Marshal.Copy(ptr, PixelArray, 0, NumPixels)
-        tmpBMP.UnlockBits(bmpData)
+        bmp.UnlockBits(bmpData)
 
         'Getting height and width
         Width = bmp.Width
@@ -53,17 +48,15 @@ Public Module Functions
         'Getting opaqueness
         opaqueness = CInt(transbuff * 255)
 
-        For abc = 0 To NumPixels - 1
+        For i = 0 To NumPixels - 1
             CX = CX + 1
             If CX >= Width Then
                 CX = 0
                 CY = CY + 1
             End If
-            X = CX
-            Y = CY
-            ghi = PixelArray(Width * Y + X)
+            pixel = PixelArray(Width * CY + CX)
             'Getting alpha (transparency) value
-            Alpha = (ghi >> 24) And 255
+            Alpha = (pixel >> 24) And 255
 
             If Alpha > opaqueness Then
                 thisRec = New Rectangle(CX, CY, 1, 1)
@@ -78,7 +71,7 @@ Public Module Functions
 
         Dim arlist As ArrayList
         Dim fs As IO.FileStream
-        Dim [DTI] As New GlyphList
+        Dim glyphs As New GlyphList
         Dim bf As Runtime.Serialization.Formatters.Binary.BinaryFormatter
 
         fs = New IO.FileStream(DTISfile, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
@@ -95,10 +88,10 @@ Public Module Functions
         End Try
         Dim tmpobj As Object
         For Each tmpobj In arlist
-            [DTI].Add(CType(tmpobj, Bitmap))
+            glyphs.Add(CType(tmpobj, Bitmap))
         Next
 
-        Return [DTI]
+        Return glyphs
     End Function
 
     Public Class InterfaceSkin
@@ -379,7 +372,6 @@ Public Module Functions
             frm.Paint(wg)
             frm.GlobalOpacity = 0.0
             frm.ShowDialog()
-            skin = Nothing
             Return CType(result, MsgboxResult)
         Catch ex As Exception
             Return MsgboxResult.None
