@@ -92,18 +92,18 @@ Public Class BlendButton
     End Property
     Public Sub Update()
         Dim pen As Pen
-        Dim obj As Bitmap = New Bitmap(States_Normal.Glyphs.Item(0).Width, States_Normal.Glyphs.Item(0).Height)
-        Dim gr As Graphics = Graphics.FromImage(obj)
+        Dim glyph As Bitmap = New Bitmap(States_Normal.Glyphs.Item(0).Width, States_Normal.Glyphs.Item(0).Height)
+        Dim gr As Graphics = Graphics.FromImage(glyph)
 
 
-        Dim drawtcolor As ButtonState = Me.States_Normal
+        Dim textstate As ButtonState = Me.States_Normal
         If bs = States.Normal Then
             If States_Normal.IsAnimation = True Then
                 SetAnimation(States_Normal.Glyphs, States_Normal.Interval, States_Normal.Type)
 
             Else
-                gr.DrawImage(States_Normal.Glyphs.Item(0), New System.Drawing.Rectangle(0, 0, obj.Width, obj.Height))
-                drawtcolor = Me.States_Normal
+                gr.DrawImage(States_Normal.Glyphs.Item(0), New System.Drawing.Rectangle(0, 0, glyph.Width, glyph.Height))
+                textstate = Me.States_Normal
 
             End If
         End If
@@ -113,8 +113,8 @@ Public Class BlendButton
                 SetAnimation(States_MouseOver.Glyphs, States_MouseOver.Interval, States_MouseOver.Type)
 
             Else
-                gr.DrawImage(States_MouseOver.Glyphs.Item(0), New System.Drawing.Rectangle(0, 0, obj.Width, obj.Height))
-                drawtcolor = Me.States_MouseOver
+                gr.DrawImage(States_MouseOver.Glyphs.Item(0), New System.Drawing.Rectangle(0, 0, glyph.Width, glyph.Height))
+                textstate = Me.States_MouseOver
 
             End If
         End If
@@ -124,8 +124,8 @@ Public Class BlendButton
                 SetAnimation(States_MouseDown.Glyphs, States_MouseDown.Interval, States_MouseDown.Type)
 
             Else
-                gr.DrawImage(States_MouseDown.Glyphs.Item(0), New System.Drawing.Rectangle(0, 0, obj.Width, obj.Height))
-                drawtcolor = Me.States_MouseDown
+                gr.DrawImage(States_MouseDown.Glyphs.Item(0), New System.Drawing.Rectangle(0, 0, glyph.Width, glyph.Height))
+                textstate = Me.States_MouseDown
 
             End If
         End If
@@ -135,47 +135,47 @@ Public Class BlendButton
                 SetAnimation(States_Disabled.Glyphs, States_Disabled.Interval, States_Disabled.Type)
 
             Else
-                gr.DrawImage(States_Disabled.Glyphs.Item(0), New System.Drawing.Rectangle(0, 0, obj.Width, obj.Height))
-                drawtcolor = Me.States_Disabled
+                gr.DrawImage(States_Disabled.Glyphs.Item(0), New System.Drawing.Rectangle(0, 0, glyph.Width, glyph.Height))
+                textstate = Me.States_Disabled
 
             End If
         End If
 
-        Dim sz As SizeF = gr.MeasureString(Text, drawtcolor.Font, obj.Size, StringFormat.GenericTypographic)
+        Dim sz As SizeF = gr.MeasureString(Text, textstate.Font, glyph.Size, StringFormat.GenericTypographic)
 
         Dim offset As Point = New Point(0, 0)
-        offset.X = (obj.Width - sz.Width) / 2
-        offset.Y = (obj.Height - sz.Height) / 2
-        pen = New Pen(drawtcolor.Color, 1)
-        gr.DrawString(Text, drawtcolor.Font, pen.Brush, offset.X + drawtcolor.TextOffset.X, offset.Y + drawtcolor.TextOffset.Y, StringFormat.GenericTypographic)
+        offset.X = (glyph.Width - sz.Width) / 2
+        offset.Y = (glyph.Height - sz.Height) / 2
+        pen = New Pen(textstate.Color, 1)
+        gr.DrawString(Text, textstate.Font, pen.Brush, offset.X + textstate.TextOffset.X, offset.Y + textstate.TextOffset.Y, StringFormat.GenericTypographic)
         pen.Dispose()
 
         gr.Dispose()
-        Paint(obj, True)
+        Paint(glyph, True)
     End Sub
 
     Private Sub BlendButton_AnimationFrameChanged() Handles Me.AnimationFrameChanged
         Dim pen As Pen
-        Dim obj As Bitmap = New Bitmap(States_Normal.Glyphs.Item(0).Width, States_Normal.Glyphs.Item(0).Height)
-        Dim gr As Graphics = Graphics.FromImage(obj)
+        Dim glyph As Bitmap = New Bitmap(States_Normal.Glyphs.Item(0).Width, States_Normal.Glyphs.Item(0).Height)
+        Dim gr As Graphics = Graphics.FromImage(glyph)
 
-        Dim drawtcolor As ButtonState = Me.States_Normal
+        Dim textstate As ButtonState = Me.States_Normal
         ' The text takes the font, colour and offset of the state that is playing.
-        If bs = States.MouseOver Then drawtcolor = Me.States_MouseOver
-        If bs = States.MouseDown Then drawtcolor = Me.States_MouseDown
-        If bs = States.Disabled Then drawtcolor = Me.States_Disabled
+        If bs = States.MouseOver Then textstate = Me.States_MouseOver
+        If bs = States.MouseDown Then textstate = Me.States_MouseDown
+        If bs = States.Disabled Then textstate = Me.States_Disabled
 
-        Dim sz As SizeF = gr.MeasureString(Text, drawtcolor.Font, obj.Size, StringFormat.GenericTypographic)
+        Dim sz As SizeF = gr.MeasureString(Text, textstate.Font, glyph.Size, StringFormat.GenericTypographic)
 
         Dim offset As Point = New Point(0, 0)
-        offset.X = (obj.Width - sz.Width) / 2
-        offset.Y = (obj.Height - sz.Height) / 2
-        pen = New Pen(drawtcolor.Color, 1)
-        gr.DrawString(Text, drawtcolor.Font, pen.Brush, offset.X + drawtcolor.TextOffset.X, offset.Y + drawtcolor.TextOffset.Y, StringFormat.GenericTypographic)
+        offset.X = (glyph.Width - sz.Width) / 2
+        offset.Y = (glyph.Height - sz.Height) / 2
+        pen = New Pen(textstate.Color, 1)
+        gr.DrawString(Text, textstate.Font, pen.Brush, offset.X + textstate.TextOffset.X, offset.Y + textstate.TextOffset.Y, StringFormat.GenericTypographic)
         pen.Dispose()
 
         gr.Dispose()
-        AnimationOverlay = obj
+        AnimationOverlay = glyph
     End Sub
 
     Private Sub BlendButton_EnabledChanged() Handles Me.EnabledChanged
