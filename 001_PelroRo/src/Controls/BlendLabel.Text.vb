@@ -35,7 +35,7 @@ Partial Public Class BlendLabel
             g.DrawString(txt, ifont, ibrush, New RectangleF(ioffset.X, ioffset.Y, sz.Width, sz.Height), fmt)
         End Using
         Paint(glyph, True)
-        If usr Then SetRegion(New Region(New Rectangle(0, 0, glyph.Width, glyph.Height)))
+        If squareregion Then SetRegion(New Region(New Rectangle(0, 0, glyph.Width, glyph.Height)))
     End Sub
 
 End Class

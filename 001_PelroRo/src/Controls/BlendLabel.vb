@@ -101,13 +101,13 @@ Partial Public Class BlendLabel
         End Set
     End Property
 
-    Private usr As Boolean
+    Private squareregion As Boolean
     Public Property UseSquareRegion() As Boolean
         Get
-            Return Me.usr
+            Return Me.squareregion
         End Get
         Set(ByVal Value As Boolean)
-            usr = Value
+            squareregion = Value
             updatetext()
         End Set
     End Property
