@@ -23,7 +23,7 @@ Public Class EnumeratedControlHost
         ' This is the text the selection list shows for the item.
         Return "Rect[" + Me.HWnd.ToString + "]"
     End Function
-    Private Sub EnumeratedBlendControl_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
+    Private Sub EnumeratedControlHost_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
         ' Each arrow key release nudges the item one pixel, with Y growing downward. A locked item
         ' ignores the keys.
         If Me.Focused = True And locked = False Then
@@ -41,7 +41,7 @@ Public Class EnumeratedControlHost
             End If
         End If
     End Sub
-    Private Sub EnumeratedBlendControl_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
+    Private Sub EnumeratedControlHost_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
         Form1.SelectRECT(Me)
         oldloc = Me.Location
         ' Cursor on its own is the host's Cursor property, typed Object; the screen cursor is
@@ -51,7 +51,7 @@ Public Class EnumeratedControlHost
         ' The timer starts last, so its first tick already has both start positions.
         tim.Start()
     End Sub
-    Private Sub tim_Tick1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tim.Tick
+    Private Sub tim_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tim.Tick
         ' While locked, ticks keep reselecting the item but never move it.
         If locked = False Then
             ' The new location is the start location plus how far the cursor has moved. For
@@ -61,7 +61,7 @@ Public Class EnumeratedControlHost
         End If
         Form1.SelectRECT(Me)
     End Sub
-    Private Sub EnumeratedBlendControl_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
+    Private Sub EnumeratedControlHost_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
         ' Only MouseUp stops the timer, so the drag lasts until the button is released.
         tim.Stop()
     End Sub
@@ -88,7 +88,7 @@ Public Class ELabel
     Public Overrides Function ToString() As String
         Return "Label." + Text
     End Function
-    Private Sub EnumeratedBlendControl_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
+    Private Sub ELabel_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
         If Me.Focused = True And locked = False Then
             If e.KeyCode = Keys.Left Then
                 Me.Location = New Point(Me.Location.X - 1, Me.Location.Y)
@@ -106,21 +106,21 @@ Public Class ELabel
             Me.Focused = True
         End If
     End Sub
-    Private Sub EnumeratedBlendControl_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
+    Private Sub ELabel_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
         Form1.SelectLabel(Me)
         Form1.LoseFocus()
         oldloc = Me.Location
         oldcur = Cursor.Position
         tim.Start()
     End Sub
-    Private Sub tim_Tick1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tim.Tick
+    Private Sub tim_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tim.Tick
         If locked = False Then
             ' Same start-plus-cursor-offset rule as the rectangle host.
             Me.Location = oldloc - oldcur + Cursor.Position
         End If
         Form1.SelectLabel(Me)
     End Sub
-    Private Sub EnumeratedBlendControl_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
+    Private Sub ELabel_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
         tim.Stop()
     End Sub
 
@@ -172,7 +172,7 @@ Public Class EnumeratedBlendControl
         oldcur = Cursor.Position
         tim.Start()
     End Sub
-    Private Sub tim_Tick1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tim.Tick
+    Private Sub tim_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tim.Tick
         If locked = False Then
             Me.Location = oldloc - oldcur + Cursor.Position
         End If
