@@ -1,5 +1,4 @@
 Imports PelroRo
-Imports PelroRo.Constants
 Imports PelroRo.Controls
 Public Class Form1
     Private WithEvents frm As BlendForm
@@ -32,15 +31,15 @@ Public Class Form1
             End If
         Catch ex As Exception
             ' If obj is not a BlendObject either, this cast throws out of the method.
-            Dim objj As BlendObject = obj
-            If objj.Type = ObjectType.BlendControl And objj.SubType = "BlendControl" Then
-                SelectBlendControl(objj.BlendControl)
+            Dim blendobj As BlendObject = obj
+            If blendobj.Type = ObjectType.BlendControl And blendobj.SubType = "BlendControl" Then
+                SelectBlendControl(blendobj.BlendControl)
             End If
-            If objj.Type = ObjectType.BlendControl And objj.SubType = "BlendLabel" Then
-                SelectLabel(ObjectToLabel(objj))
+            If blendobj.Type = ObjectType.BlendControl And blendobj.SubType = "BlendLabel" Then
+                SelectLabel(ObjectToLabel(blendobj))
             End If
-            If objj.Type = ObjectType.WindowsControlHost And objj.SubType = "WindowsControlHost" Then
-                SelectRECT(objj.WindowsControlHost)
+            If blendobj.Type = ObjectType.WindowsControlHost And blendobj.SubType = "WindowsControlHost" Then
+                SelectRECT(blendobj.WindowsControlHost)
             End If
         End Try
     End Sub
