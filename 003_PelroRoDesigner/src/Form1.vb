@@ -400,7 +400,7 @@ Public Class Form1
         ElseIf obj.Type = ObjectType.WindowsControlHost Then
             Try
                 Dim s As String = InputBox("Please enter a decimal value between 0 and 1 to indicate the opacity of this object. The current opacity level is " & obj.WindowsControlHost.Opacity.ToString)
-                DirectCast(obj.WindowsControlHost, EnumeratedControlHost).Opacity = s
+                obj.WindowsControlHost.Opacity = s
             Catch ex As Exception
                 MsgBox(ex.Message)
             End Try
