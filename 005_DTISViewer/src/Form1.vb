@@ -7,7 +7,7 @@ Public Class Form1
         Show()
     End Sub
 
-    Private Sub Form1_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Panel1.Paint
+    Private Sub Panel1_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Panel1.Paint
         Try
             ' Before any file is opened, sequence is Nothing, so this throws and the catch leaves
             ' the panel blank white. Frames are drawn at a fixed (100, 100) offset.
